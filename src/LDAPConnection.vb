@@ -118,7 +118,7 @@ Public Class LDAPConnection
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-UserEnabled")
             ' The bitwise-AND matching rule excludes accounts that have the disabled bit (2) set
             ' in userAccountControl.
-            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=" & EscapeLdapFilterValue(userSipUri) & ")(objectCategory=person)(!userAccountControl:1.2.840.113556.1.4.803:=2))"
+            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=" & EscapeLdapFilterValue(userSipUri) & ")(objectCategory=person)(!(userAccountControl:1.2.840.113556.1.4.803:=2)))"
             Logger.LogDebug("LDAPConnection::isAccountValid:Checking if account is valid for user [" & userSipUri & "]")
 
             Dim retItem As SearchResult = AcctSearcher.FindOne
@@ -197,20 +197,19 @@ Public Class LDAPConnection
                 Logger.LogDebug("LDAPConnection::DisableAccount:Found user: " & userEntry.Path)
 
                 'Set user to disabled
-                userDirEntry.Properties("msRTCSIP-UserEnabled").Value = False
+                userDirEntry.Properties("msRTCSIP-UserEnabled").Value = "FALSE"
 
                 'Remove all the homeserver entries
-                userDirEntry.Properties("msRTCSIP-PrimaryHomeServer").Clear()
+                userDirEntry.Properties("msRTCSIP-PrimaryHomeServer").Value = Nothing
 
                 If userDirEntry.Properties.Contains("msRTCSIP-DeploymentLocator") Then
                     Logger.LogDebug("Removing AD property: msRTCSIP-DeploymentLocator")
-                    ' ADSI control code 1 clears the whole attribute, and the value argument is
-                    ' not used for a clear.
-                    userDirEntry.Invoke("PutEx", 1, "msRTCSIP-DeploymentLocator", 0)
+                    ' Setting Nothing clears the whole attribute on the next commit.
+                    userDirEntry.Properties("msRTCSIP-DeploymentLocator").Value = Nothing
                 End If
                 If userDirEntry.Properties.Contains("msRTCSIP-InternetAccessEnabled") Then
                     Logger.LogDebug("Removing AD property: msRTCSIP-InternetAccessEnabled")
-                    userDirEntry.Invoke("PutEx", 1, "msRTCSIP-InternetAccessEnabled", 0)
+                    userDirEntry.Properties("msRTCSIP-InternetAccessEnabled").Value = Nothing
                 End If
 
                 ' For svrType 2 with svrEdition 0, the two attributes that
@@ -218,16 +217,16 @@ Public Class LDAPConnection
                 If svrType = 2 And svrEdition = 0 Then
                     If userDirEntry.Properties.Contains("msRTCSIP-UserPolicies") Then
                         Logger.LogDebug("LDAPConnection::DisableExtraLyncAttributes:Removing AD property: msRTCSIP-UserPolicies")
-                        userDirEntry.Invoke("PutEx", 1, "msRTCSIP-UserPolicies", 0)
+                        userDirEntry.Properties("msRTCSIP-UserPolicies").Value = Nothing
                     End If
 
                     If userDirEntry.Properties.Contains("msRTCSIP-OptionFlags") Then
                         Logger.LogDebug("LDAPConnection::DisableExtraLyncAttributes:Removing AD property: msRTCSIP-OptionFlags")
-                        userDirEntry.Invoke("PutEx", 1, "msRTCSIP-OptionFlags", 0)
+                        userDirEntry.Properties("msRTCSIP-OptionFlags").Value = Nothing
                     End If
                 End If
 
-                ' The property edits and the PutEx clears wait in the entry's property cache until
+                ' The property edits and the clears wait in the entry's property cache until
                 ' this call writes them together.
                 userDirEntry.CommitChanges()
                 Logger.LogDebug("LDAPConnection::DisableAccount:Committed changes to the AD")
@@ -296,12 +295,12 @@ Public Class LDAPConnection
 
                 If userDirEntry.Properties.Contains("msRTCSIP-UserPolicies") Then
                     Logger.LogDebug("LDAPConnection::DisableExtraLyncAttributes:Removing AD property: msRTCSIP-UserPolicies")
-                    userDirEntry.Invoke("PutEx", 1, "msRTCSIP-UserPolicies", 0)
+                    userDirEntry.Properties("msRTCSIP-UserPolicies").Value = Nothing
                 End If
 
                 If userDirEntry.Properties.Contains("msRTCSIP-OptionFlags") Then
                     Logger.LogDebug("LDAPConnection::DisableExtraLyncAttributes:Removing AD property: msRTCSIP-OptionFlags")
-                    userDirEntry.Invoke("PutEx", 1, "msRTCSIP-OptionFlags", 0)
+                    userDirEntry.Properties("msRTCSIP-OptionFlags").Value = Nothing
                 End If
 
                 userDirEntry.CommitChanges()
@@ -358,7 +357,7 @@ Public Class LDAPConnection
             Dim subEntry As DirectoryEntry = CreateLdapDirectoryEntry(serverName & "/" & domainDN)
             AcctSearcher = New DirectorySearcher(subEntry)
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-PrimaryUserAddress")
-            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=*)(objectCategory=person)(!userAccountControl:1.2.840.113556.1.4.803:=2))"
+            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=*)(objectCategory=person)(!(userAccountControl:1.2.840.113556.1.4.803:=2)))"
             Logger.LogDebug("LDAPConnection::GetUsersInDomainDN:Searching for users using LDAP search string: " & subEntry.Path)
 
             ' A nonzero page size turns on paged searching. SizeLimit stops the result set at
@@ -419,7 +418,7 @@ Public Class LDAPConnection
 
             ' This filter also requires msRTCSIP-UserEnabled to be TRUE, which GetUsersInDomainDN
             ' does not.
-            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=*)(objectCategory=person)(!userAccountControl:1.2.840.113556.1.4.803:=2)(msRTCSIP-UserEnabled=TRUE))"
+            AcctSearcher.Filter = "(&(msRTCSIP-PrimaryUserAddress=*)(objectCategory=person)(!(userAccountControl:1.2.840.113556.1.4.803:=2))(msRTCSIP-UserEnabled=TRUE))"
             Logger.LogDebug("LDAPConnection::getAllLyncUsers:Searching for users using LDAP search...")
 
             AcctSearcher.PageSize = 50000
