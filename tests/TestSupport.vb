@@ -1,5 +1,5 @@
 ' Helpers shared by the tests: a worker and its event arguments as the forms hand them on, a user
-' list file, and a look at the directory stand-in through ldapsearch.
+' list file, and a look at the stand-ins' data through ldapsearch and psql.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Module TestSupport
@@ -17,7 +17,18 @@ Public Module TestSupport
     End Function
 
     Public Function LdapEntry(ByVal uid As String) As String
-        Dim psi As New ProcessStartInfo("ldapsearch", "-x -LLL -H ldap://127.0.0.1 -b dc=corp,dc=example (cn=" & uid & ")")
+        Return RunTool("ldapsearch", "-x -LLL -H ldap://127.0.0.1 -b dc=corp,dc=example (cn=" & uid & ")")
+    End Function
+
+    ''' <summary>
+    ''' Runs one statement on a database of the rtc stand-in's PostgreSQL and returns what it printed.
+    ''' </summary>
+    Public Function RtcSql(ByVal database As String, ByVal statement As String) As String
+        Return RunTool("psql", "-h 127.0.0.1 -p 5433 -U postgres -tA -d " & database & " -c """ & statement & """").Trim()
+    End Function
+
+    Private Function RunTool(ByVal tool As String, ByVal arguments As String) As String
+        Dim psi As New ProcessStartInfo(tool, arguments)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         Using p As Process = Process.Start(psi)
