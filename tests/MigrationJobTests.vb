@@ -24,7 +24,7 @@ Public Class MigrationJobTests
     Public Sub ValidateSucceedsWhenEveryDisableHasReplicated()
         Dim e As New DoWorkEventArgs(Nothing)
         Call New ValidateUserDisabledProcessor().Validate(ServerType.Lync2013, ServerEdition.Standard, LDAP_HOST,
-            UserFile("sip:alice@corp.example", "sip:bob@corp.example"), 2, New List(Of String) From {"localhost\lync2013"}, NoInstances, NewWorker(), e)
+            UserFile("sip:alice@corp.example", "sip:frank@corp.example"), 2, New List(Of String) From {"localhost\lync2013"}, NoInstances, NewWorker(), e)
         Assert.Equal(JobType.Validate, CType(e.Result, SummaryCounters).GetResultType())
         Assert.DoesNotContain("msRTCSIP-UserPolicies", LdapEntry("alice"))
         Assert.DoesNotContain("msRTCSIP-OptionFlags", LdapEntry("alice"))

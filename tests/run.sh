@@ -3,7 +3,7 @@
 # under Mono (with Xvfb where there is no display).
 set -e
 cd "$(dirname "$0")/.."
-export MONO_IOMAP=all NTLM_USER_FILE="$PWD/stubs/tds/ntlm-users"
+export MONO_IOMAP=all NTLM_USER_FILE="$PWD/stubs/tds/ntlm-users" WMI_DATA_FILE="$PWD/stubs/System.Management/instances.txt"
 dotnet build tests/MigrationUtilityV3.Tests.vbproj -v q -nologo
 bash stubs/start.sh
 if [ -z "$DISPLAY" ]; then
