@@ -240,7 +240,7 @@ Partial Class frmMain
         '
         Me.lblExportUsersWithErrorsValue.Location = New System.Drawing.Point(318, 228)
         Me.lblExportUsersWithErrorsValue.Name = "lblExportUsersWithErrorsValue"
-        Me.lblExportUsersWithErrorsValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblExportUsersWithErrorsValue.Size = New System.Drawing.Size(44, 13)
         Me.lblExportUsersWithErrorsValue.TabIndex = 33
         Me.lblExportUsersWithErrorsValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -249,7 +249,7 @@ Partial Class frmMain
         Me.lblExportUsersNotFoundValue.Location = New System.Drawing.Point(318, 214)
         Me.lblExportUsersNotFoundValue.Name = "lblExportUsersNotFoundValue"
         Me.lblExportUsersNotFoundValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblExportUsersNotFoundValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblExportUsersNotFoundValue.Size = New System.Drawing.Size(44, 13)
         Me.lblExportUsersNotFoundValue.TabIndex = 32
         Me.lblExportUsersNotFoundValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -258,7 +258,7 @@ Partial Class frmMain
         Me.lblExportUsersProcessOkValue.Location = New System.Drawing.Point(318, 200)
         Me.lblExportUsersProcessOkValue.Name = "lblExportUsersProcessOkValue"
         Me.lblExportUsersProcessOkValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblExportUsersProcessOkValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblExportUsersProcessOkValue.Size = New System.Drawing.Size(44, 13)
         Me.lblExportUsersProcessOkValue.TabIndex = 31
         Me.lblExportUsersProcessOkValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -355,7 +355,7 @@ Partial Class frmMain
         '
         Me.lblDisableUsersWithErrorsValue.Location = New System.Drawing.Point(318, 228)
         Me.lblDisableUsersWithErrorsValue.Name = "lblDisableUsersWithErrorsValue"
-        Me.lblDisableUsersWithErrorsValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDisableUsersWithErrorsValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDisableUsersWithErrorsValue.TabIndex = 39
         Me.lblDisableUsersWithErrorsValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -364,7 +364,7 @@ Partial Class frmMain
         Me.lblDisableUsersNotFoundValue.Location = New System.Drawing.Point(318, 214)
         Me.lblDisableUsersNotFoundValue.Name = "lblDisableUsersNotFoundValue"
         Me.lblDisableUsersNotFoundValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblDisableUsersNotFoundValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDisableUsersNotFoundValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDisableUsersNotFoundValue.TabIndex = 38
         Me.lblDisableUsersNotFoundValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -373,7 +373,7 @@ Partial Class frmMain
         Me.lblDisableUsersProcessOkValue.Location = New System.Drawing.Point(318, 200)
         Me.lblDisableUsersProcessOkValue.Name = "lblDisableUsersProcessOkValue"
         Me.lblDisableUsersProcessOkValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblDisableUsersProcessOkValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDisableUsersProcessOkValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDisableUsersProcessOkValue.TabIndex = 37
         Me.lblDisableUsersProcessOkValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -465,7 +465,7 @@ Partial Class frmMain
         '
         Me.lblDeleteUsersWithErrorsValue.Location = New System.Drawing.Point(318, 228)
         Me.lblDeleteUsersWithErrorsValue.Name = "lblDeleteUsersWithErrorsValue"
-        Me.lblDeleteUsersWithErrorsValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDeleteUsersWithErrorsValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDeleteUsersWithErrorsValue.TabIndex = 47
         Me.lblDeleteUsersWithErrorsValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -474,7 +474,7 @@ Partial Class frmMain
         Me.lblDeleteUsersNotFoundValue.Location = New System.Drawing.Point(318, 214)
         Me.lblDeleteUsersNotFoundValue.Name = "lblDeleteUsersNotFoundValue"
         Me.lblDeleteUsersNotFoundValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblDeleteUsersNotFoundValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDeleteUsersNotFoundValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDeleteUsersNotFoundValue.TabIndex = 46
         Me.lblDeleteUsersNotFoundValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
@@ -483,7 +483,7 @@ Partial Class frmMain
         Me.lblDeleteUsersProcessOkValue.Location = New System.Drawing.Point(318, 200)
         Me.lblDeleteUsersProcessOkValue.Name = "lblDeleteUsersProcessOkValue"
         Me.lblDeleteUsersProcessOkValue.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.lblDeleteUsersProcessOkValue.Size = New System.Drawing.Size(44, 11)
+        Me.lblDeleteUsersProcessOkValue.Size = New System.Drawing.Size(44, 13)
         Me.lblDeleteUsersProcessOkValue.TabIndex = 45
         Me.lblDeleteUsersProcessOkValue.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
