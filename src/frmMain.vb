@@ -9,6 +9,12 @@ Public Class frmMain
     ''' </summary>
     Private migrationJobInProgress As Boolean = False
 
+    ''' <summary>
+    ''' The counters the last job left in its DoWorkEventArgs.Result. RunWorkerCompletedEventArgs.Result
+    ''' throws when the job was cancelled, so the completion handlers read them from here.
+    ''' </summary>
+    Private lastJobResult As SummaryCounters = Nothing
+
     Public Sub New()
 
         ' This call is required by the designer.
@@ -344,6 +350,7 @@ Public Class frmMain
                 theUserValidateProcessor.Validate(theJobConfig.getTheServerType, theJobConfig.getTheServerEdition, theJobConfig.getTheLDAPServer, theJobConfig.getTheUserListPath, theJobConfig.getTheUserCount, theJobConfig.getTheFrontEndDbsIns, theJobConfig.getTheBackEndDbsIns, bgwMigrationJob, e)
 
         End Select
+        lastJobResult = e.Result
 
         Logger.ExitMethod()
     End Sub
@@ -370,10 +377,8 @@ Public Class frmMain
         ' Set the job as completed.
         If e.Error Is Nothing Then
 
-            ' e.Result is read only inside this branch. BackgroundWorker rethrows the worker's
-            ' exception when Result is read after DoWork failed, so the Error check must stay
-            ' first.
-            Dim jobResults As SummaryCounters = e.Result
+            ' The counters are read only inside this branch, as a failed DoWork sets none.
+            Dim jobResults As SummaryCounters = lastJobResult
             ' The first branch compares the raw value 0 while the others use named JobType
             ' members, so renumbering or reordering Constants.JobType changes which finished job
             ' reaches HandleExportComplete.
@@ -442,11 +447,11 @@ Public Class frmMain
         End If
 
         ' Update UI with counters.
-        updateCountersOnUI(e.Result)
+        updateCountersOnUI(lastJobResult)
 
 
         ' Log the counters.
-        Logger.LogCounters(e.Result)
+        Logger.LogCounters(lastJobResult)
 
         Logger.ExitMethod()
 
@@ -466,10 +471,10 @@ Public Class frmMain
         End If
 
         ' Display the counters on the UI.
-        updateCountersOnUI(e.Result)
+        updateCountersOnUI(lastJobResult)
 
         ' Log the counters.
-        Logger.LogCounters(e.Result)
+        Logger.LogCounters(lastJobResult)
         Logger.ExitMethod()
 
     End Sub
@@ -489,10 +494,10 @@ Public Class frmMain
         End If
 
         ' Update UI with counters.
-        updateCountersOnUI(e.Result)
+        updateCountersOnUI(lastJobResult)
 
         ' Log the counters.
-        Logger.LogCounters(e.Result)
+        Logger.LogCounters(lastJobResult)
 
         Logger.ExitMethod()
 

@@ -92,15 +92,25 @@ Public Class MigrationJobTests
     End Sub
 
     <Fact>
-    Public Sub AbortStopsBeforeTheNextUser()
-        Dim worker As BackgroundWorker = NewWorker()
-        Dim e As New DoWorkEventArgs(Nothing)
-        worker.CancelAsync()
-        Call New DeleteUserDataProcessor().DeleteData(ServerType.OCS2007R2, ServerEdition.Standard, LDAP_HOST,
-            UserFile("sip:bob@corp.example"), 1, New List(Of String) From {"localhost\ocs"}, NoInstances, worker, e)
-        Assert.True(e.Cancel)
-        Assert.Equal(0, CType(e.Result, SummaryCounters).getProccessedOkCount())
-        Assert.Equal("1", RtcSql("rtc_ocs", "SELECT count(*) FROM ResourceDirectory WHERE ResourceId = 2"))
+    Public Sub AbortNowStopsTheRunningExportAndReadsCancelled()
+        Using form As New frmMain()
+            form.Show()
+            form.cbxServerType.SelectedIndex = ServerType.Lync2013
+            form.cbxServerEdition.SelectedIndex = ServerEdition.Standard
+            form.tbxLDAPServer.Text = LDAP_HOST
+            form.lblUserSelectFilePath.Text = UserFile(Enumerable.Repeat("sip:nobody@corp.example", 2000).ToArray())
+            form.lblUserSelectionFoundValue.Text = "2000"
+            form.tbxExportDBInstance.Text = "localhost\lync2013"
+            form.btnExportContactLists.PerformClick()
+            form.btnExportContactLists.PerformClick()
+            Dim deadline As Date = Now.AddSeconds(60)
+            Do While form.lblJobStatus.Text = JOB_IN_PROGRESS AndAlso Now < deadline
+                Application.DoEvents()
+            Loop
+            Assert.Equal(JOB_STATUS_CANCELLED, form.lblJobStatus.Text)
+            Assert.Equal(EXPORT_CONTACT_LIST_BUTTON_TITLE, form.btnExportContactLists.Text)
+            Assert.InRange(CInt(form.lblExportUsersNotFoundValue.Text), 0, 1999)
+        End Using
     End Sub
 
 End Class
