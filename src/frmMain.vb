@@ -430,10 +430,10 @@ Public Class frmMain
         lbxDeleteDataDBInstancesBE.Items.Clear()
         ' Type index 2 with edition index 1 is the one combination whose export instance goes to
         ' the back-end list. GenerateJobConfig applies the same rule, so change both together.
-        If cbxServerType.SelectedIndex = 2 And cbxServerEdition.SelectedIndex = 1 Then
+        If tbxExportDBInstance.Text <> "" And cbxServerType.SelectedIndex = 2 And cbxServerEdition.SelectedIndex = 1 Then
             ' Change the backend list
             lbxDeleteDataDBInstancesBE.Items.Insert(0, tbxExportDBInstance.Text)
-        Else
+        ElseIf tbxExportDBInstance.Text <> "" Then
             ' Change the frontend list.
             lbxDeleteDataDBInstancesFE.Items.Insert(0, tbxExportDBInstance.Text)
         End If

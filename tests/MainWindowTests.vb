@@ -75,6 +75,22 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub LcsExportLeavesNoEmptyInstanceName()
+        Using form As New frmMain()
+            form.Show()
+            form.cbxServerType.SelectedIndex = ServerType.LCS2005
+            form.cbxServerEdition.SelectedIndex = ServerEdition.Standard
+            form.tbxLDAPServer.Text = LDAP_HOST
+            form.lblUserSelectFilePath.Text = UserFile("sip:alice@corp.example", "sip:bob@corp.example")
+            form.lblUserSelectionFoundValue.Text = "2"
+            form.btnExportContactLists.PerformClick()
+            WaitForJobEnd(form)
+            Assert.Equal(JOB_STATUS_DONE, form.lblJobStatus.Text)
+            Assert.DoesNotContain("", form.lbxDeleteDataDBInstancesFE.Items.Cast(Of String))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LogLevelIsOneChoiceAndFiltersTheLog()
         Using form As New frmMain()
             Logger.LogError("LogLevelTest opens the log")

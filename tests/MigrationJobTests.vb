@@ -103,10 +103,7 @@ Public Class MigrationJobTests
             form.tbxExportDBInstance.Text = "localhost\lync2013"
             form.btnExportContactLists.PerformClick()
             form.btnExportContactLists.PerformClick()
-            Dim deadline As Date = Now.AddSeconds(60)
-            Do While form.lblJobStatus.Text = JOB_IN_PROGRESS AndAlso Now < deadline
-                Application.DoEvents()
-            Loop
+            WaitForJobEnd(form)
             Assert.Equal(JOB_STATUS_CANCELLED, form.lblJobStatus.Text)
             Assert.Equal(EXPORT_CONTACT_LIST_BUTTON_TITLE, form.btnExportContactLists.Text)
             Assert.InRange(CInt(form.lblExportUsersNotFoundValue.Text), 0, 1999)

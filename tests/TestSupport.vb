@@ -16,6 +16,17 @@ Public Module TestSupport
         Return path
     End Function
 
+    ''' <summary>
+    ''' Lets the main window's job run, handling the window's events, until its status leaves Running
+    ''' (60 seconds at most).
+    ''' </summary>
+    Public Sub WaitForJobEnd(ByVal form As frmMain)
+        Dim deadline As Date = Now.AddSeconds(60)
+        Do While form.lblJobStatus.Text = JOB_IN_PROGRESS AndAlso Now < deadline
+            Application.DoEvents()
+        Loop
+    End Sub
+
     Public Function LdapEntry(ByVal uid As String) As String
         Return RunTool("ldapsearch", "-x -LLL -H ldap://127.0.0.1 -b dc=corp,dc=example (cn=" & uid & ")")
     End Function
