@@ -49,6 +49,7 @@ Public Class UserListFileGenerator
         Catch ex As Exception
             Logger.LogError("UserListFileGenerator::generateFile:Failed to read/write input/output files. Ensure they aren't in use by another program")
             MsgBox("Please ensure that the input/output files are currently not in use by another program." & ex.Message, MsgBoxStyle.Exclamation)
+            closeOutputFile()
             Throw ex
         End Try
         If allUsers Then

@@ -113,6 +113,7 @@ Public Class ContactExportProcessor
                 hasErrors = True
                 Logger.LogError("ContactExportProcessor::GenerateFile:Configured and detected server mismatch.")
                 MsgBox("Configured sever type does not match the server type detected. See log for details.", MsgBoxStyle.Information)
+                aDbCon.Close()
                 Throw New Exception("Configured sever type does not match the server type detected. See log for details.")
             End If
         End If
@@ -162,10 +163,10 @@ Public Class ContactExportProcessor
                 If IsExistsCommServerAccount(user, svrType) Then
                     Try
                         userContacts = GetRosterForCommServerUser(user, svrType)
-                        Logger.LogInfo("ContactExportProcessor::GenerateFile:Processed user OK: " & user)
-                        cnt.userProcessedOK()
                         'write the contacts for the user
                         contactFileWriter.writeUsersContacts(userContacts)
+                        Logger.LogInfo("ContactExportProcessor::GenerateFile:Processed user OK: " & user)
+                        cnt.userProcessedOK()
 
                     Catch ex As Exception
                         Logger.LogError("ContactExportProcessor::GenerateFile:Encountered an error while processing user: " & user & ". Excep: " & ex.Message)
@@ -187,8 +188,9 @@ Public Class ContactExportProcessor
 
         Next
 
-        'All done, now close the output file
+        'All done, now close the output file and the database connection
         contactFileWriter.Close()
+        If aDbCon IsNot Nothing Then aDbCon.Close()
 
         e.Result = cnt
         Logger.ExitMethod()

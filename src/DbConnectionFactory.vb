@@ -93,6 +93,10 @@ Public Class DbConnectionFactory
         Else
             Logger.LogError("DbConnectionFactory::GetCommSvrDbCon:" & serverName & " does not appear to be a valid backend database instance for Communications Server")
         End If
+        ' The connection is handed on only with a recognised database; otherwise it is closed here.
+        If CommSvrDbCon Is Nothing Then
+            con.Close()
+        End If
 
         Logger.ExitMethod()
         Return CommSvrDbCon

@@ -18,6 +18,8 @@ Public Class DeleteUserDataProcessor
     ''' </summary>
     Private totalNumberOfUserDeletesToDo As Integer = 0
     Private counters As SummaryCounters = Nothing
+    ' Every connection that setupDBConnections opened, closed by DeleteData when the job ends.
+    Private openedDbConnections As New List(Of CommSvrDbConnection)
 
     'setup the necessary LDAP connection
     Private ldapCon As LDAPConnection = Nothing
@@ -58,7 +60,8 @@ Public Class DeleteUserDataProcessor
         Dim userList As List(Of String) = Utils.ReadUsersFromFile(userFilePath)
 
         ' Each list of connections is opened and type checked before its deletes run, so a failed
-        ' connection or a type mismatch stops the job before data is removed.
+        ' connection or a type mismatch stops the job before data is removed. Every connection
+        ' opened here is closed when the job ends, finished or failed.
         Try
             'Next lets setup the database connections
             If svrEdition = Constants.ServerEdition.Standard Then
@@ -111,6 +114,10 @@ Public Class DeleteUserDataProcessor
         Catch ex As Exception
             Logger.LogError("DeleteUserDataProcessor::DeleteData:Hit an error while setting up the db connections.")
             Throw ex
+        Finally
+            For Each dbc As CommSvrDbConnection In openedDbConnections
+                dbc.Close()
+            Next
         End Try
 
         e.Result = counters
@@ -204,6 +211,7 @@ Public Class DeleteUserDataProcessor
                 If aDbCon.CheckConnection Then
                     Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Connection check OK. Adding DB Instance: " & cmdb)
                     dbcons.Add(aDbCon)
+                    openedDbConnections.Add(aDbCon)
                 Else
                     Logger.LogError("DeleteUserDataProcessor::DeleteData:Failed to connect to DBInstance: " & cmdb)
                     Throw New Exception("Failed to connect to Database Instance " & cmdb)

@@ -13,7 +13,8 @@ Public Class EnduserRoster
     Private Const sipPrefix As String = "sip:"
 
     ''' <summary>
-    ''' Splits a stored contact into user id and domain around its last "@".
+    ''' Splits a stored contact into user id and domain around its last "@". A contact without "@"
+    ''' is all user id, with no domain.
     ''' </summary>
     Public Class contactGroupPair
         Private contact As String
@@ -25,9 +26,13 @@ Public Class EnduserRoster
             Me.contact = con
             Me.groupName = grp
 
-            Me.contactDomain = Right(Me.contact, Me.contact.Length - InStrRev(Me.contact, "@"))
-            Dim suri As String = Mid(Me.contact, InStr(Me.contact, ":") + 1).Replace(Me.contactDomain, "")
-            Me.contactUserId = Left(suri, suri.Length - 1)
+            If InStr(Me.contact, "@") <> 0 Then
+                Me.contactDomain = Right(Me.contact, Me.contact.Length - InStrRev(Me.contact, "@"))
+                Dim suri As String = Mid(Me.contact, InStr(Me.contact, ":") + 1).Replace(Me.contactDomain, "")
+                Me.contactUserId = Left(suri, suri.Length - 1)
+            Else
+                Me.contactUserId = Mid(Me.contact, InStr(Me.contact, ":") + 1)
+            End If
 
         End Sub
 
@@ -47,12 +52,14 @@ Public Class EnduserRoster
         Me.roster = New Dictionary(Of String, List(Of String))
         Me.rosterOwner = removeSipUriPrefix(enduser.ToLower)
 
+        ' An owner without "@" is all user id, and its domain stays Nothing.
         If InStr(enduser, "@") <> 0 Then
             Me.rosterOwnerDomain = Right(Me.rosterOwner, Me.rosterOwner.Length - InStrRev(Me.rosterOwner, "@"))
+            Dim suri As String = Mid(Me.rosterOwner, InStr(Me.rosterOwner, ":") + 1).Replace(Me.rosterOwnerDomain, "")
+            Me.rosterOwnerUserId = Left(suri, suri.Length - 1)
+        Else
+            Me.rosterOwnerUserId = Mid(Me.rosterOwner, InStr(Me.rosterOwner, ":") + 1)
         End If
-
-        Dim suri As String = Mid(Me.rosterOwner, InStr(Me.rosterOwner, ":") + 1).Replace(Me.rosterOwnerDomain, "")
-        Me.rosterOwnerUserId = Left(suri, suri.Length - 1)
 
         Logger.LogDebug("EnduserRoster::New:Setup roster for user: " + enduser)
     End Sub

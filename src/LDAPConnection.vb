@@ -112,7 +112,7 @@ Public Class LDAPConnection
 
         Try
             If GlobalDirEntry Is Nothing Then
-                CreateDirectoryEntry(Nothing)
+                CreateLdapDirectoryEntry(Nothing)
             End If
             AcctSearcher = New DirectorySearcher(GlobalDirEntry)
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-UserEnabled")
@@ -148,6 +148,7 @@ Public Class LDAPConnection
         Catch ex As Exception
             Logger.LogError("LDAPConnection::isAccountValid:Error while validating account for user [" & userSipUri & "]:" & ex.Message)
             Logger.LogError(ex.ToString)
+            retVal = False
 
             If AcctSearcher IsNot Nothing Then
                 AcctSearcher.Dispose()
@@ -178,7 +179,7 @@ Public Class LDAPConnection
 
         Try
             If GlobalDirEntry Is Nothing Then
-                CreateDirectoryEntry(Nothing)
+                CreateLdapDirectoryEntry(Nothing)
             End If
             AcctSearcher = New DirectorySearcher(GlobalDirEntry)
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-PrimaryUserAddress")
@@ -276,7 +277,7 @@ Public Class LDAPConnection
 
         Try
             If GlobalDirEntry Is Nothing Then
-                CreateDirectoryEntry(Nothing)
+                CreateLdapDirectoryEntry(Nothing)
             End If
             AcctSearcher = New DirectorySearcher(GlobalDirEntry)
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-PrimaryUserAddress")
@@ -380,9 +381,12 @@ Public Class LDAPConnection
                     returnArray(UBound(returnArray)) = userEntry.GetDirectoryEntry().Properties("msRTCSIP-PrimaryUserAddress").Value
                     Logger.LogDebug("LDAPConnection::GetUsersInDomainDN:Found user using our DN: string.  Adding " & returnArray(UBound(returnArray)).ToString)
                 Next
+                results.Dispose()
             End If
             AcctSearcher.Dispose()
             AcctSearcher = Nothing
+            subEntry.Close()
+            subEntry.Dispose()
 
 
         Catch ex As Exception
@@ -411,7 +415,7 @@ Public Class LDAPConnection
 
         Try
             If GlobalDirEntry Is Nothing Then
-                CreateDirectoryEntry(Nothing)
+                CreateLdapDirectoryEntry(Nothing)
             End If
             AcctSearcher = New DirectorySearcher(GlobalDirEntry)
             AcctSearcher.PropertiesToLoad.Add("msRTCSIP-PrimaryUserAddress")
@@ -432,6 +436,7 @@ Public Class LDAPConnection
                     returnList.Add(userEntry.GetDirectoryEntry().Properties("msRTCSIP-PrimaryUserAddress").Value)
                     Logger.LogDebug("LDAPConnection::getAllLyncUsers:Adding " & userEntry.GetDirectoryEntry().Properties("msRTCSIP-PrimaryUserAddress").Value)
                 Next
+                results.Dispose()
             End If
             AcctSearcher.Dispose()
             AcctSearcher = Nothing

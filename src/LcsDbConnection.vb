@@ -18,7 +18,7 @@ Public Class LcsDbConnection
 
     ''' <summary>
     ''' All deletes for resId run in one transaction. Returns True after commit and False after
-    ''' rollback. Errors are logged, not thrown.
+    ''' rollback. Errors in the deletes are logged, not thrown; a failed batch id read is thrown.
     ''' </summary>
     Public Overrides Function DeleteResourceDirectory(ByVal resId As Integer) As Boolean
         Logger.EnterMethod()
@@ -26,8 +26,7 @@ Public Class LcsDbConnection
         Dim cmd As SqlCommand = New SqlCommand
         Dim returnResult As Boolean
         ' Batch ids are read before the transaction starts, because their BatchSubParent rows are
-        ' deleted further down. If this read fails, the list is empty and no BatchSubChild rows
-        ' are deleted.
+        ' deleted further down. If this read fails, its error is thrown before anything is deleted.
         Dim batchIds As ArrayList = GetBatchIdsforGivenSubscriberId(resId)
         Dim batchId As Integer
 
@@ -173,8 +172,7 @@ Public Class LcsDbConnection
     ''' <returns>ArrayList</returns>
     ''' <remarks></remarks>
     Private Function GetBatchIdsforGivenSubscriberId(ByVal resId As Integer) As ArrayList
-        ' Never returns Nothing. After an error it returns whatever ids were read before the
-        ' failure.
+        ' Never returns Nothing. An error is logged and thrown, so no partial list is returned.
         Logger.EnterMethod()
         Dim cmd As SqlCommand = New SqlCommand
         Dim AlBatchId As ArrayList = Nothing
@@ -200,6 +198,7 @@ Public Class LcsDbConnection
 
         Catch Excep As Exception
             Logger.LogError("LcsDbConnection::GetBatchIdsforGivenSubscriberId:Error while retrieving the BatchId's for SubscriberId [" + resId.ToString + "]..." + Excep.Message)
+            Throw Excep
         End Try
 
         Logger.ExitMethod()

@@ -52,8 +52,9 @@ Public Module Logger
     End Sub
 
     Private Sub LogMsg(ByVal msg As String)
-        Dim tWriter As System.IO.TextWriter = GetLogFile()
         SyncLock (theLock)
+            ' The log file is opened under the lock, so two threads' first messages share one writer.
+            Dim tWriter As System.IO.TextWriter = GetLogFile()
             If Not IsNothing(tWriter) Then
                 tWriter.WriteLine(msg)
                 ' Flushing each line keeps the file complete if the process ends abruptly.

@@ -13,6 +13,8 @@ Public Class ValidateUserDisabledProcessor
     Private ldapCon As LDAPConnection = Nothing
     Private ldapServer As String = Nothing
     Private counters As SummaryCounters = New SummaryCounters(Constants.JobType.Validate)
+    ' Every connection that setupDBConnections opened, closed by Validate when the job ends.
+    Private openedDbConnections As New List(Of CommSvrDbConnection)
 
     ''' <summary>
     ''' The instance lists used depend on edition and type. Standard uses the Front-End list. For
@@ -87,6 +89,10 @@ Public Class ValidateUserDisabledProcessor
             ' and are rethrown after this log line.
             Logger.LogError("ValidateUserDisabledProcessor::Validate:Hit an error while setting up the db connections.")
             Throw ex
+        Finally
+            For Each dbCon As CommSvrDbConnection In openedDbConnections
+                dbCon.Close()
+            Next
         End Try
 
         ' This is set only when every check passed; any exception leaves e.Result unset.
@@ -109,6 +115,7 @@ Public Class ValidateUserDisabledProcessor
                 If aDbCon.CheckConnection() Then
                     Logger.LogDebug("ValidateUserDisabledProcessor::setupDBConnections:Connection check OK. Adding DB Instance: " + dbi)
                     dbCons.Add(aDbCon)
+                    openedDbConnections.Add(aDbCon)
                 Else
                     Throw New Exception(Constants.DB_INSTANCE_CONNECT_ERROR + dbi)
                 End If

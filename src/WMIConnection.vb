@@ -146,9 +146,9 @@ Public Class WMIConnection
 #Region "private methods"
 
     ''' <summary>
-    ''' Maps group name to group id as a string. Returns Nothing when there are no groups and on any
-    ''' failure, including a duplicate or missing name rejected by Dictionary.Add, so one bad row
-    ''' drops all groups.
+    ''' Maps group name to group id as a string. Returns Nothing when there are no groups. Any
+    ''' failure, including a duplicate or missing name rejected by Dictionary.Add, is logged and
+    ''' thrown, so the user is not taken for one without groups.
     ''' </summary>
     Private Function getGroups(ByVal userInstanceId As String) As Dictionary(Of String, String)
         Logger.EnterMethod()
@@ -176,17 +176,17 @@ Public Class WMIConnection
                 groups = Nothing
             End If
         Catch e As Exception
-            Logger.LogDebug("WMIConnection::getGroups:No groups found for InstanceId [" + userInstanceId + "]:" + e.Message)
-            groups = Nothing
+            Logger.LogDebug("WMIConnection::getGroups:Could not get the groups for InstanceId [" + userInstanceId + "]:" + e.Message)
+            Throw e
         End Try
         Logger.ExitMethod()
         Return groups
     End Function
 
     ''' <summary>
-    ''' Maps contact SIP URI to a single group id. Any failure returns Nothing and drops every
-    ''' contact; this includes a duplicate URI and a missing or empty groupID array. An empty result
-    ''' also returns Nothing.
+    ''' Maps contact SIP URI to a single group id. An empty result returns Nothing. Any failure,
+    ''' including a duplicate URI and a missing or empty groupID array, is logged and thrown, so the
+    ''' user is not taken for one without contacts.
     ''' </summary>
     Private Function getContacts(ByVal userInstanceId As String) As Dictionary(Of String, String)
         Logger.EnterMethod()
@@ -218,8 +218,8 @@ Public Class WMIConnection
                 contacts = Nothing
             End If
         Catch e As Exception
-            Logger.LogDebug("WMIConnection::getContacts:No contacts found for user [" + userInstanceId + "]:" + e.Message)
-            contacts = Nothing
+            Logger.LogDebug("WMIConnection::getContacts:Could not get the contacts for user [" + userInstanceId + "]:" + e.Message)
+            Throw e
         End Try
         Logger.ExitMethod()
         Return contacts

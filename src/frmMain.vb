@@ -652,8 +652,9 @@ Public Class frmMain
         ' abort button stay visible until ResetForm clears the flag.
         If migrationJobInProgress Then
             e.Cancel = True
+        Else
+            lblJobStatus.Text = "Ready"
         End If
-        lblJobStatus.Text = "Ready"
     End Sub
 
     ''' <summary>

@@ -64,4 +64,14 @@ Public Class DirectoryJobTests
         Assert.False(ldap.isAccountValid("sip:nobody@corp.example"))
     End Sub
 
+    <Fact>
+    Public Sub DroppedSharedEntryIsBoundAgainFromTheServer()
+        Dim ldap As New LDAPConnection(LDAP_HOST)
+        ldap.CloseGlobalDirEntry()
+        Assert.True(ldap.isAccountValid("sip:alice@corp.example"))
+        ldap.CloseGlobalDirEntry()
+        ldap.DisableAccount("sip:dave@corp.example", ServerEdition.Standard, ServerType.Lync2013)
+        Assert.Contains("msRTCSIP-UserEnabled: FALSE", LdapEntry("dave"))
+    End Sub
+
 End Class

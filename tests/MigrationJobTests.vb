@@ -21,6 +21,13 @@ Public Class MigrationJobTests
     End Sub
 
     <Fact>
+    Public Sub RosterOwnerWithoutAtSignIsWholeUserId()
+        Dim roster As New EnduserRoster("sip:Admin")
+        Assert.Equal("admin", roster.getRosterOwnerUserId())
+        Assert.Null(roster.getRosterOwnerDomain())
+    End Sub
+
+    <Fact>
     Public Sub ValidateSucceedsWhenEveryDisableHasReplicated()
         Dim e As New DoWorkEventArgs(Nothing)
         Call New ValidateUserDisabledProcessor().Validate(ServerType.Lync2013, ServerEdition.Standard, LDAP_HOST,
@@ -47,6 +54,7 @@ Public Class MigrationJobTests
         Assert.Equal(1, counters.getProccessedOkCount())
         Assert.Equal(1, counters.getNotFoundDisabledCount())
         Assert.Equal(0, counters.getErroredUsersCount())
+        Assert.Equal(0, OpenSessions(14336) + OpenSessions(14337))
         For Each db As String In {"rtc_lync2010be", "rtc_lync2010fe"}
             Assert.Equal("0", RtcSql(db, "SELECT (SELECT count(*) FROM ContactGroup WHERE OwnerId = 3) + (SELECT count(*) FROM ContactGroupAssoc WHERE OwnerId = 3)" &
                 " + (SELECT count(*) FROM CachedContainerMember WHERE MemberId = 3) + (SELECT count(*) FROM ContainerMemberUser WHERE MemberId = 3)" &

@@ -38,6 +38,15 @@ Public Module TestSupport
         Return RunTool("psql", "-h 127.0.0.1 -p 5433 -U postgres -tA -d " & database & " -c """ & statement & """").Trim()
     End Function
 
+    ''' <summary>
+    ''' Empties SqlClient's pool of the connections that were closed, then counts this machine's
+    ''' connections still open to an rtc stand-in instance's port.
+    ''' </summary>
+    Public Function OpenSessions(ByVal port As Integer) As Integer
+        Data.SqlClient.SqlConnection.ClearAllPools()
+        Return RunTool("ss", "-Htn state established dport = :" & port).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+    End Function
+
     Private Function RunTool(ByVal tool As String, ByVal arguments As String) As String
         Dim psi As New ProcessStartInfo(tool, arguments)
         psi.UseShellExecute = False

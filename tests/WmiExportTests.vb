@@ -20,6 +20,24 @@ Public Class WmiExportTests
     End Sub
 
     <Fact>
+    Public Sub UnreadableContactRowCountsTheUserAsErrored()
+        Dim dataFile As String = Environment.GetEnvironmentVariable("WMI_DATA_FILE")
+        Dim copy As String = IO.Path.GetTempFileName()
+        File.WriteAllText(copy, File.ReadAllText(dataFile) & "MSFT_SIPESUserContactData" & vbTab & "UserInstanceID={0DA00000-0000-0000-0000-000000000004}" &
+                          vbTab & "SIPURI=sip:alice@corp.example" & vbTab & "groupID:uint32[]=1" & vbLf)
+        Environment.SetEnvironmentVariable("WMI_DATA_FILE", copy)
+        Try
+            Dim e As New DoWorkEventArgs(Nothing)
+            Call New ContactExportProcessor().GenerateFile(ServerType.LCS2005, ServerEdition.Standard, LDAP_HOST,
+                UserFile("sip:dave@corp.example"), 1, New List(Of String), New List(Of String), NewWorker(), e)
+            Assert.Equal(0, CType(e.Result, SummaryCounters).getProccessedOkCount())
+            Assert.Equal(1, CType(e.Result, SummaryCounters).getErroredUsersCount())
+        Finally
+            Environment.SetEnvironmentVariable("WMI_DATA_FILE", dataFile)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WhereClauseMatchesEscapedValuesWithoutRegardToCase()
         Dim wmi As New WMIConnection()
         Assert.Equal("{0A1CE000-0000-0000-0000-000000000001}", wmi.getUserInstanceID("SIP:Alice@corp.example"))
