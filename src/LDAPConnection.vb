@@ -213,9 +213,9 @@ Public Class LDAPConnection
                     userDirEntry.Properties("msRTCSIP-InternetAccessEnabled").Value = Nothing
                 End If
 
-                ' For svrType 2 with svrEdition 0, the two attributes that
-                ' DisableExtraLyncAttributes removes are cleared here as well, in the same commit.
-                If svrType = 2 And svrEdition = 0 Then
+                ' For Lync 2010 Standard, the two attributes that DisableExtraLyncAttributes
+                ' removes are cleared here as well, in the same commit.
+                If svrType = Constants.ServerType.Lync2010 And svrEdition = Constants.ServerEdition.Standard Then
                     If userDirEntry.Properties.Contains("msRTCSIP-UserPolicies") Then
                         Logger.LogDebug("LDAPConnection::DisableExtraLyncAttributes:Removing AD property: msRTCSIP-UserPolicies")
                         userDirEntry.Properties("msRTCSIP-UserPolicies").Value = Nothing

@@ -24,7 +24,7 @@ Public Class frmMain
         ' Populate the Combo Boxes.
         cbxServerType.DataSource = System.Enum.GetValues(GetType(Constants.ServerType))
         ' The lists follow Enum.GetValues order, and the rest of the form compares the resulting
-        ' indexes numerically.
+        ' indexes with the enum members.
         cbxServerEdition.DataSource = System.Enum.GetValues(GetType(Constants.ServerEdition))
 
         ' Set the selected index to -1 , which will show a blank line in the combo box.
@@ -278,7 +278,7 @@ Public Class frmMain
         Logger.LogInfo("btnDeleteData_Click:Using Job Configuration: " & theJobConfig.ToString())
 
         ' Deletion is gated twice. The button is enabled only after validation succeeds or for
-        ' type index 2 with edition index 0, and every visible instance list must be non-empty.
+        ' Lync 2010 Standard, and every visible instance list must be non-empty.
         If isValidDeleteTabData() Then
 
 
@@ -379,10 +379,7 @@ Public Class frmMain
 
             ' The counters are read only inside this branch, as a failed DoWork sets none.
             Dim jobResults As SummaryCounters = lastJobResult
-            ' The first branch compares the raw value 0 while the others use named JobType
-            ' members, so renumbering or reordering Constants.JobType changes which finished job
-            ' reaches HandleExportComplete.
-            If CInt(jobResults.GetResultType) = 0 Then
+            If jobResults.GetResultType = Constants.JobType.Export Then
                 HandleExportComplete(e)
             ElseIf jobResults.GetResultType = Constants.JobType.Disable Then
                 HandleDisableComplete(e)
@@ -428,9 +425,9 @@ Public Class frmMain
         ' Both lists are emptied even when the export was cancelled, so instance names typed on
         ' the Delete tab before the export are lost.
         lbxDeleteDataDBInstancesBE.Items.Clear()
-        ' Type index 2 with edition index 1 is the one combination whose export instance goes to
-        ' the back-end list. GenerateJobConfig applies the same rule, so change both together.
-        If tbxExportDBInstance.Text <> "" And cbxServerType.SelectedIndex = 2 And cbxServerEdition.SelectedIndex = 1 Then
+        ' Lync 2010 Enterprise is the one combination whose export instance goes to the back-end
+        ' list. GenerateJobConfig applies the same rule, so change both together.
+        If tbxExportDBInstance.Text <> "" And cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 And cbxServerEdition.SelectedIndex = Constants.ServerEdition.Enterprise Then
             ' Change the backend list
             lbxDeleteDataDBInstancesBE.Items.Insert(0, tbxExportDBInstance.Text)
         ElseIf tbxExportDBInstance.Text <> "" Then
@@ -504,9 +501,9 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Runs only when the validate job finished without an error. Apart from type index 2 with
-    ''' edition index 0 in UpdateUIForSelectedVersion, this is the only place that enables the
-    ''' delete button. Any later type or edition change disables it again.
+    ''' Runs only when the validate job finished without an error. Apart from Lync 2010 Standard in
+    ''' UpdateUIForSelectedVersion, this is the only place that enables the delete button. Any later
+    ''' type or edition change disables it again.
     ''' </summary>
     Private Sub HandleValidateComplete()
         Logger.EnterMethod()
@@ -678,16 +675,16 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Shows, hides and relabels the Delete tab inputs for the selected type and edition. Type
-    ''' indexes 0 and 1 hide the export instance box. With edition index 0 only the front-end list
-    ''' is shown. Otherwise, type indexes 0 and 1 show only the back-end list, index 2 shows both,
-    ''' and anything else, including -1, shows only the front-end list. Visibility matters because
-    ''' isValidDeleteTabData demands entries only in visible lists.
+    ''' Shows, hides and relabels the Delete tab inputs for the selected type and edition. LCS 2005
+    ''' and OCS 2007 R2 hide the export instance box. With Standard only the front-end list is
+    ''' shown. Otherwise, LCS 2005 and OCS 2007 R2 show only the back-end list, Lync 2010 shows
+    ''' both, and anything else, including no selection (-1), shows only the front-end list.
+    ''' Visibility matters because isValidDeleteTabData demands entries only in visible lists.
     ''' </summary>
     Private Sub UpdateUIForSelectedVersion()
         ' First work out if the server edition (Std or Ent) is being selected (for LCS 2005).
         ' Deal with the UI with no Standard or Enterprise version (for LCS 2005 only)
-        If cbxServerEdition.SelectedIndex = 0 Then
+        If cbxServerEdition.SelectedIndex = Constants.ServerEdition.Standard Then
 
             ' Hide the BE tab.
             ToggleDeleteTabUI(False, False)
@@ -696,7 +693,7 @@ Public Class frmMain
             ToggleDeleteTabUI(True, True)
 
 
-            If cbxServerType.SelectedIndex = 0 Then
+            If cbxServerType.SelectedIndex = Constants.ServerType.LCS2005 Then
                 ' We have selected Standard or Enterprise for LCS 2005
                 ' Update the Delete Tab UI for LCS.  
                 ' Hide the User Name: window, and rename the FE window to "FE Hostname:" to just accept IP address/hostname.
@@ -712,7 +709,7 @@ Public Class frmMain
                 lblDeleteDataValidateDisableResult.Show()
                 btnDeleteData.Enabled = False
 
-            ElseIf cbxServerType.SelectedIndex = 1 Then
+            ElseIf cbxServerType.SelectedIndex = Constants.ServerType.OCS2007R2 Then
                 ' We have selected Standard or Enterprise for OCS 2007 R2
                 ' Update the Delete Tab UI for OCS.
                 tbxExportDBInstance.Hide()
@@ -727,7 +724,7 @@ Public Class frmMain
                 lblDeleteDataValidateDisableResult.Show()
                 btnDeleteData.Enabled = False
 
-            ElseIf cbxServerType.SelectedIndex = 2 Then
+            ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 Then
                 ' We have select Standard or Enterprise for Lync 2010
                 lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
                 tbxExportDBInstance.Show()
@@ -741,11 +738,11 @@ Public Class frmMain
                 btnDeleteDataValidateUsersDisabled.Hide()
                 pbrValidateDisable.Hide()
                 lblDeleteDataValidateDisableResult.Hide()
-                ' Type index 2 with edition index 0 is the only combination that both hides
-                ' validation and enables deletion.
+                ' Lync 2010 Standard is the only combination that both hides validation and
+                ' enables deletion.
                 btnDeleteData.Enabled = True
 
-            ElseIf cbxServerType.SelectedIndex = 3 Then
+            ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2013 Then
                 ' We have select Standard or Enterprise for Lync 2013
                 lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
                 tbxExportDBInstance.Show()
@@ -765,7 +762,7 @@ Public Class frmMain
         Else
 
             ' Update the Delete Tab UI.
-            If cbxServerType.SelectedIndex = 0 Then
+            If cbxServerType.SelectedIndex = Constants.ServerType.LCS2005 Then
                 ' We have selected Standard or Enterprise for LCS 2005
                 ' Update the Delete Tab UI for LCS.  
                 ' Hide the User Name: window, and rename the FE window to "FE Hostname:" to just accept IP address/hostname.
@@ -783,7 +780,7 @@ Public Class frmMain
                 pbrValidateDisable.Show()
                 lblDeleteDataValidateDisableResult.Show()
                 btnDeleteData.Enabled = False
-            ElseIf cbxServerType.SelectedIndex = 1 Then
+            ElseIf cbxServerType.SelectedIndex = Constants.ServerType.OCS2007R2 Then
                 ' We have selected Standard or Enterprise for OCS 2007 R2
                 ' Update the Delete Tab UI for OCS.
                 tbxExportDBInstance.Hide()
@@ -802,7 +799,7 @@ Public Class frmMain
                 btnDeleteData.Enabled = False
 
 
-            ElseIf cbxServerType.SelectedIndex = 2 Then
+            ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 Then
                 ' Here the export box names a back-end instance, matching the back-end routing in
                 ' GenerateJobConfig and HandleExportComplete.
                 lblExportDBInstance.Text = "Back End Server DB Instance Name:"
@@ -826,7 +823,7 @@ Public Class frmMain
                 btnDeleteData.Enabled = False
 
             Else
-                ' Reached for type index 3 and also when no server type is selected (-1).
+                ' Reached for Lync 2013 and S4B 2015, and also when no server type is selected (-1).
                 lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
                 ttpMain.SetToolTip(tbxExportDBInstance, "This should be of the format myLync2013Server.corp.example\rtclocal")
                 tbxExportDBInstance.Show()
@@ -938,7 +935,7 @@ Public Class frmMain
     ''' <summary>
     ''' The list box items are copied into new lists, so edits made while a job runs do not reach
     ''' it. The export instance is then added to one list unless it is already there. Example: with
-    ''' type index 2, edition index 1, back-end list {"be1\rtc"} and export box "be2\rtc", the
+    ''' Lync 2010 Enterprise, back-end list {"be1\rtc"} and export box "be2\rtc", the
     ''' back-end list becomes {"be1\rtc", "be2\rtc"}. If the box held "be1\rtc", the list would stay
     ''' at one entry.
     ''' </summary>
@@ -966,7 +963,7 @@ Public Class frmMain
         If tbxExportDBInstance.Text <> "" Then
             ' Add the instance to the list depending on the server type.
             ' For a Lync 2010 enterprise server, the export DB instance is a back end instance.
-            If cbxServerType.SelectedIndex = 2 And cbxServerEdition.SelectedIndex = 1 Then
+            If cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 And cbxServerEdition.SelectedIndex = Constants.ServerEdition.Enterprise Then
                 ' Change the backend list
                 If Not beDbInstanceList.Contains(tbxExportDBInstance.Text) Then
                     beDbInstanceList.Add(tbxExportDBInstance.Text)

@@ -167,9 +167,9 @@ Public Class frmUserSelectionGenerator
         Dim userInputPath As String = args(3)
         Dim userOutputPath As String = args(4)
 
-        ' Exactly one of isNTServer and isNTSync ends up True. Indexes 2 and 3 set the first, and
-        ' every other index sets the second.
-        If serverTypeIndex = 2 Or serverTypeIndex = 3 Then
+        ' Exactly one of isNTServer and isNTSync ends up True. Lync 2010 and Lync 2013 set the
+        ' first, and every other index sets the second.
+        If serverTypeIndex = Constants.ServerType.Lync2010 Or serverTypeIndex = Constants.ServerType.Lync2013 Then
             isNTServer = True
         Else
             ' Connecting to eDir
