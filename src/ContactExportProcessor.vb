@@ -97,10 +97,10 @@ Public Class ContactExportProcessor
 
             If hasErrors = True Then
                 Logger.LogError("ContactExportProcessor::GenerateFile:Failed to setup the necessary data connections")
-                Throw New Exception("Failed to establish the necessary data connections")
+                Throw New Exception(Constants.MSGBOX_CONNECTION_ERROR)
             End If
         Catch ex As Exception
-            MsgBox("Failed to establish the necessary data connections. See log for details")
+            MsgBox(Constants.MSGBOX_CONNECTION_ERROR_SEE_LOG)
             ' The exception propagates out of DoWork, so the background job ends with its Error
             ' set instead of carrying on without connections.
             Throw ex
@@ -112,9 +112,9 @@ Public Class ContactExportProcessor
             If Not verifyDBType(svrType, aDbCon) Then
                 hasErrors = True
                 Logger.LogError("ContactExportProcessor::GenerateFile:Configured and detected server mismatch.")
-                MsgBox("Configured sever type does not match the server type detected. See log for details.", MsgBoxStyle.Information)
+                MsgBox(Constants.MSGBOX_DB_MISMATCH_ERROR, MsgBoxStyle.Information)
                 aDbCon.Close()
-                Throw New Exception("Configured sever type does not match the server type detected. See log for details.")
+                Throw New Exception(Constants.MSGBOX_DB_MISMATCH_ERROR)
             End If
         End If
 
@@ -125,21 +125,21 @@ Public Class ContactExportProcessor
         Try
             ' A relative name, so the file lands in the current working directory, as logged
             ' below.
-            contactFileWriter = New ContactListFileWriter("ExportedContacts.csv")
+            contactFileWriter = New ContactListFileWriter(Constants.CONTACT_EXPORT_FILENAME)
             Logger.LogInfo("Assuming the Users have Contacts, they will be exported to: " & Environment.CurrentDirectory & "\" & contactFileWriter.GetOutFileName())
 
         Catch ex As Exception
             'Could not create the file...throw message and exit
             Logger.LogError("ContactExportProcessor::GenerateFile:Failed to write the output file. Ensure it is not in use by another program.")
-            MsgBox("Please ensure that the output file is currently not in use by another program. See log for details.", MsgBoxStyle.Exclamation)
+            MsgBox(Constants.MSGBOX_OUTPUT_FILE_LOCKED, MsgBoxStyle.Exclamation)
             Throw ex
         End Try
 
         'check migration data connections etc are OK
         If hasErrors = True Then
             Logger.LogError("ContactExportProcessor::GenerateFile:Encountered an error while processing the Export Job.")
-            MsgBox("Failed to process the Contact Export. See log for details.", MsgBoxStyle.Exclamation)
-            Throw New Exception("Failed to process the Contact Export. See log for details.")
+            MsgBox(Constants.MSGBOX_CONTACT_EXPORT_FAILED, MsgBoxStyle.Exclamation)
+            Throw New Exception(Constants.MSGBOX_CONTACT_EXPORT_FAILED)
         End If
 
         'lets now walk the list of users, update the progress, retrieve the contacts of each user and write the records to the file

@@ -48,11 +48,11 @@ Public Class DeleteUserDataProcessor
             ldapCon = New LDAPConnection(ldapServer)
 
             If ldapCon Is Nothing Then
-                Throw New Exception("Failed to establish the necessary data connections")
+                Throw New Exception(Constants.MSGBOX_CONNECTION_ERROR)
             End If
         Catch ex As Exception
             Logger.LogError("DeleteUserDataProcessor::DeleteData:Failed to setup the necessary LDAP connection")
-            MsgBox("Failed to establish the necessary data connections. See log for details")
+            MsgBox(Constants.MSGBOX_CONNECTION_ERROR_SEE_LOG)
             Throw ex
         End Try
 
@@ -129,7 +129,7 @@ Public Class DeleteUserDataProcessor
         Logger.EnterMethod()
         For Each dbcon As CommSvrDbConnection In dbconnections
             If Utils.verifyDBType(stype, dbcon) = False Then
-                Throw New Exception("Detected database type differed from configured database type...Aborting.")
+                Throw New Exception(Constants.DB_MISMATCH_ABORT)
             End If
         Next
         Logger.ExitMethod()
@@ -214,7 +214,7 @@ Public Class DeleteUserDataProcessor
                     openedDbConnections.Add(aDbCon)
                 Else
                     Logger.LogError("DeleteUserDataProcessor::DeleteData:Failed to connect to DBInstance: " & cmdb)
-                    Throw New Exception("Failed to connect to Database Instance " & cmdb)
+                    Throw New Exception(Constants.DB_INSTANCE_CONNECT_ERROR & cmdb)
                 End If
             Next
         Catch ex As Exception

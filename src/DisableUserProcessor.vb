@@ -28,11 +28,11 @@ Public Class DisableUserProcessor
             End If
 
             If connectionFailure Then
-                Throw New Exception("Failed to establish the necessary data connections")
+                Throw New Exception(Constants.MSGBOX_CONNECTION_ERROR)
             End If
         Catch ex As Exception
             Logger.LogError("DisableUserProcessor::DisableUsers:Failed to setup the necessary LDAP connection")
-            MsgBox("Failed to establish the necessary data connections. See log for details")
+            MsgBox(Constants.MSGBOX_CONNECTION_ERROR_SEE_LOG)
             ' Rethrown after logging so the caller sees the failure before any user is touched.
             Throw ex
         End Try

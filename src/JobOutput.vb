@@ -28,17 +28,17 @@ Public Class UserListFileGenerator
         Catch ex As Exception
             If isLync Or isSkype Then
                 Logger.LogError("UserListFileGenerator::generateFile:Failed to connect to LDAP server")
-                MsgBox("Failed to connect with LDAP server." & ex.Message, MsgBoxStyle.Exclamation)
+                MsgBox(Constants.MSGBOX_LDAP_CONN_ERROR & ex.Message, MsgBoxStyle.Exclamation)
                 Throw ex
             Else
                 ' WMI is created before LDAP, so a Nothing wmiCon means the WMI step failed and
                 ' the LDAP constructor never ran.
                 If wmiCon Is Nothing Then
                     Logger.LogError("UserListFileGenerator::generateFile:Failed to WMI interface  on the localhost." & ex.Message)
-                    MsgBox("Failed to connect to the WMI interface.", MsgBoxStyle.Exclamation)
+                    MsgBox(Constants.MSGBOX_WMI_CONN_ERROR, MsgBoxStyle.Exclamation)
                 Else
                     Logger.LogError("UserListFileGenerator::generateFile:Failed to connect with LDAP server" & ex.Message)
-                    MsgBox("Failed to connect with LDAP server.", MsgBoxStyle.Exclamation)
+                    MsgBox(Constants.MSGBOX_LDAP_CONN_ERROR, MsgBoxStyle.Exclamation)
                 End If
                 Throw ex
             End If
@@ -48,7 +48,7 @@ Public Class UserListFileGenerator
             batchList = Utils.ReadUsersFromFile(inputFilePath)
         Catch ex As Exception
             Logger.LogError("UserListFileGenerator::generateFile:Failed to read/write input/output files. Ensure they aren't in use by another program")
-            MsgBox("Please ensure that the input/output files are currently not in use by another program." & ex.Message, MsgBoxStyle.Exclamation)
+            MsgBox(Constants.MSGBOX_FILES_LOCKED & ex.Message, MsgBoxStyle.Exclamation)
             closeOutputFile()
             Throw ex
         End Try
@@ -132,7 +132,7 @@ Public Class UserListFileGenerator
                     Case "SIP"
                         ' The prefix is rebuilt in lower case, so output always reads
                         ' "sip:user@domain" whatever case the file used.
-                        Dim userSipUri As String = "sip:" & Trim(splitStr(1))
+                        Dim userSipUri As String = Constants.SIP_PREFIX & Trim(splitStr(1))
                         If Not userslist.Contains(userSipUri) AndAlso ldapCon.isAccountValid(userSipUri) Then
                             Logger.LogDebug("UserListFileGenerator::getUsersFromLineItem:Account is valid and Enabled in AD. Adding user: " & userSipUri)
                             userslist.Add(userSipUri)
@@ -203,7 +203,7 @@ Public Class ContactListFileWriter
                 ' AppendText keeps any existing content. The header is written only when this
                 ' instance opens the file.
                 outFile = IO.File.AppendText(outFileName)
-                outFile.WriteLine("User ID,User Domain,Contact ID,Contact Domain,Nickname,Group Name")
+                outFile.WriteLine(Constants.CONTACT_EXPORT_FILE_HEADER)
             End If
             Return outFile
         Catch ex As Exception

@@ -11,12 +11,12 @@ Public Module Logger
     Private theLock As New Object()
 
     Private Function GenerateLogFileName()
-        Dim logFileEnd As String = "." & Mid$("MigrationUtilitiesForMicrosoftUsers.txt", InStr("MigrationUtilitiesForMicrosoftUsers.txt", ".") + 1)
+        Dim logFileEnd As String = "." & Mid$(Constants.LOG_FILE_NAME, InStr(Constants.LOG_FILE_NAME, ".") + 1)
 
         ' The last four characters (".txt") are dropped and the current file time is appended. Str
         ' puts a leading space before a non-negative number, which Trim removes. A file time of
         ' 133000000000000000 gives "MigrationUtilitiesForMicrosoftUsers133000000000000000.txt".
-        logFileName = Left$("MigrationUtilitiesForMicrosoftUsers.txt", Len("MigrationUtilitiesForMicrosoftUsers.txt") - 4) & Trim$(Str(Now.ToFileTime()))
+        logFileName = Left$(Constants.LOG_FILE_NAME, Len(Constants.LOG_FILE_NAME) - 4) & Trim$(Str(Now.ToFileTime()))
         Return logFileName & logFileEnd
     End Function
 
@@ -75,7 +75,7 @@ Public Module Logger
         Catch ex As Exception
             ' On failure the writer stays Nothing, the message is dropped, and the next log call
             ' tries again.
-            MsgBox("Error writing to filesystem.  Please verify permissions." & ex.Message)
+            MsgBox(Constants.MSGBOX_FILE_WRITE_ERROR & ex.Message)
         End Try
         Return logFile
     End Function

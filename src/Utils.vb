@@ -7,7 +7,7 @@ Module Utils
         Else
             Dim strippedUri As String
             ' The prefix test ignores case. A URI without the prefix is returned unchanged.
-            If "sip:" = Left(sipURI, 4).ToLower() Then
+            If Constants.SIP_PREFIX = Left(sipURI, 4).ToLower() Then
                 strippedUri = sipURI.Remove(0, 4)
             Else
                 strippedUri = sipURI

@@ -70,7 +70,7 @@ Public Class frmMain
 
         Else
             ' If there was an error with loading the file, reset the label value.
-            lblUserSelectFilePath.Text = "USER LIST FILE NOT LOADED"
+            lblUserSelectFilePath.Text = Constants.USER_LIST_NOT_LOADED
             lblUserSelectFilePath.Font = New Font(lblUserSelectFilePath.Font.Name, 10, FontStyle.Bold)
             lblUserSelectFilePath.ForeColor = Color.Red
         End If
@@ -92,7 +92,7 @@ Public Class frmMain
             lbxDeleteDataDBInstancesFE.Items.Insert(0, tbxDeleteDataDBInstanceFE.Text)
             tbxDeleteDataDBInstanceFE.Text = ""
         Else
-            MsgBox("Please specify a correct value for the DB Instance Name. Duplicate values are not permitted", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_INVALID_DBINSTANCE, MsgBoxStyle.Information)
             tbxDeleteDataDBInstanceFE.Text = ""
         End If
 
@@ -114,7 +114,7 @@ Public Class frmMain
             lbxDeleteDataDBInstancesBE.Items.Insert(0, tbxDeleteDataDBInstanceBE.Text)
             tbxDeleteDataDBInstanceBE.Text = ""
         Else
-            MsgBox("Please specify a correct value for the DB Instance Name. Duplicate values are not permitted", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_INVALID_DBINSTANCE, MsgBoxStyle.Information)
             tbxDeleteDataDBInstanceBE.Text = ""
         End If
 
@@ -156,7 +156,7 @@ Public Class frmMain
             ' text, such as "Abort Now", requests cancellation. ResetForm must restore exactly
             ' this string. CancelAsync only sets CancellationPending; the processor has to notice
             ' it, and the form returns to idle in RunWorkerCompleted.
-            If btnExportContactLists.Text = "Export Contact Lists" Then
+            If btnExportContactLists.Text = Constants.EXPORT_CONTACT_LIST_BUTTON_TITLE Then
 
                 ' Change the Start/Cancel button to act like a cancel button.
                 ' First check the thread is not busy (this should never happpen).
@@ -167,8 +167,8 @@ Public Class frmMain
 
                     ' Change the UI to remove the user ability to restart the job until the current one is finished.
                     btnExportContactLists.FlatStyle = FlatStyle.Flat
-                    btnExportContactLists.Text = "Abort Now"
-                    lblJobStatus.Text = "Running"
+                    btnExportContactLists.Text = Constants.JOB_ABORT_NOW
+                    lblJobStatus.Text = Constants.JOB_IN_PROGRESS
                     pbrExportContacts.Value = 0
 
                     migrationJobInProgress = True
@@ -182,7 +182,7 @@ Public Class frmMain
                 Logger.LogInfo("btnExportContactLists_Click:Requested that the Job should be cancelled.")
             End If
         Else
-            MsgBox("Please specify a correct value for the DB Instance Name", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_ENTER_VALID_DBINSTANCE, MsgBoxStyle.Information)
             Logger.LogDebug("btnExportContactLists_Click:Incorrect DB Instance given. Not going to kick off Export Job.")
         End If
 
@@ -197,7 +197,7 @@ Public Class frmMain
         theJobConfig = GenerateJobConfig(Constants.JobType.Disable)
         Logger.LogInfo("btnDisableUsers_Click:Using Job Configuration: " & theJobConfig.ToString())
 
-        If btnDisableUsers.Text = "Disable Users" Then
+        If btnDisableUsers.Text = Constants.DISABLE_USERS_BUTTON_TITLE Then
 
             ' Change the Start/Cancel button to act like a cancel button.
             ' First check the thread is not busy (this should never happpen).
@@ -208,8 +208,8 @@ Public Class frmMain
 
                 ' Change the UI to remove the user ability to restart the job until the current one is finished.
                 btnDisableUsers.FlatStyle = FlatStyle.Flat
-                btnDisableUsers.Text = "Abort Now"
-                lblJobStatus.Text = "Running"
+                btnDisableUsers.Text = Constants.JOB_ABORT_NOW
+                lblJobStatus.Text = Constants.JOB_IN_PROGRESS
                 pbrDisableUsers.Value = 0
 
                 migrationJobInProgress = True
@@ -246,7 +246,7 @@ Public Class frmMain
 
                 ' Change the UI to remove the user ability to restart the job until the current one is finished.
                 btnDeleteDataValidateUsersDisabled.FlatStyle = FlatStyle.Flat
-                btnDeleteDataValidateUsersDisabled.Text = "Running"
+                btnDeleteDataValidateUsersDisabled.Text = Constants.JOB_IN_PROGRESS
                 pbrValidateDisable.Value = 0
                 ' Clears the previous result text before a new run.
                 lblDeleteDataValidateDisableResult.Text = ""
@@ -259,7 +259,7 @@ Public Class frmMain
 
             End If
         Else
-            MsgBox("Please add the Front-End/Back-End servers to the list below", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_ADD_FE_BE_SERVERS_BELOW, MsgBoxStyle.Information)
             Logger.LogDebug("btnDeleteDataValidateUsersDisabled_Click:Incorrect DB Instances provided. Not going to kick off Validation Job.")
         End If
 
@@ -282,7 +282,7 @@ Public Class frmMain
         If isValidDeleteTabData() Then
 
 
-            If btnDeleteData.Text = "Delete User Data" Then
+            If btnDeleteData.Text = Constants.DELETE_USER_DATA_BUTTON_TITLE Then
 
                 ' Change the Start/Cancel button to act like a cancel button.
                 ' First check the thread is not busy (this should never happpen).
@@ -293,8 +293,8 @@ Public Class frmMain
 
                     ' Change the UI to remove the user ability to restart the job until the current one is finished.
                     btnDeleteData.FlatStyle = FlatStyle.Flat
-                    btnDeleteData.Text = "Abort Now"
-                    lblJobStatus.Text = "Running"
+                    btnDeleteData.Text = Constants.JOB_ABORT_NOW
+                    lblJobStatus.Text = Constants.JOB_IN_PROGRESS
                     pbrDeleteData.Value = 0
 
                     ' Disable the other controls once the job starts.
@@ -310,7 +310,7 @@ Public Class frmMain
                 Logger.LogInfo("btnDeleteData_Click:Requested that the Job should be cancelled.")
             End If
         Else
-            MsgBox("Please add the Front-End/Back-End servers to the list above", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_ADD_FE_BE_SERVERS_ABOVE, MsgBoxStyle.Information)
             Logger.LogDebug("btnDeleteData_Click:Invalid FE/BE DB Instances. Not going to kick off the Delete Job.")
         End If
 
@@ -394,18 +394,17 @@ Public Class frmMain
             ' result label.
             ResetForm()
             ' The worker reports that the disabled state has not taken effect yet by throwing an
-            ' exception with exactly this message. The comparison is exact and case-sensitive, so
-            ' the thrower and this check must change together.
-            If e.Error.Message = "Disable Validation Failure" Then
+            ' exception with exactly this message. The comparison is exact and case-sensitive.
+            If e.Error.Message = Constants.DISABLE_VALIDATION_FAILED Then
                 ' Format the Disable Replication Validate Button Correctly.
                 Logger.LogError("bgwMigrationJob_RunWorkerCompleted:Disable replication has not yet completed.  Please wait a few more minutes before running the Delete process..")
-                btnDeleteDataValidateUsersDisabled.Text = "Validate Users Are Disabled"
+                btnDeleteDataValidateUsersDisabled.Text = Constants.VALIDATE_USERS_DISABLED_BUTTON_TITLE
                 lblDeleteDataValidateDisableResult.ForeColor = Color.DarkRed
-                lblDeleteDataValidateDisableResult.Text = "Not complete. Try again soon"
+                lblDeleteDataValidateDisableResult.Text = Constants.JOB_STATUS_REPLICATION_NOT_COMPLETE
                 btnDeleteDataValidateUsersDisabled.FlatStyle = FlatStyle.Standard
 
             Else
-                lblJobStatus.Text = "Error! See log."
+                lblJobStatus.Text = Constants.JOB_STATUS_ERROR
                 Logger.LogError("bgwMigrationJob_RunWorkerCompleted:" & e.Error.Message)
             End If
 
@@ -437,10 +436,10 @@ Public Class frmMain
 
         ResetForm()
         If e.Cancelled Then
-            lblJobStatus.Text = "Cancelled"
+            lblJobStatus.Text = Constants.JOB_STATUS_CANCELLED
             pbrExportContacts.Value = 0
         Else
-            lblJobStatus.Text = "Done"
+            lblJobStatus.Text = Constants.JOB_STATUS_DONE
         End If
 
         ' Update UI with counters.
@@ -461,10 +460,10 @@ Public Class frmMain
 
         ResetForm()
         If e.Cancelled Then
-            lblJobStatus.Text = "Cancelled"
+            lblJobStatus.Text = Constants.JOB_STATUS_CANCELLED
             pbrDisableUsers.Value = 0
         Else
-            lblJobStatus.Text = "Done"
+            lblJobStatus.Text = Constants.JOB_STATUS_DONE
         End If
 
         ' Display the counters on the UI.
@@ -484,10 +483,10 @@ Public Class frmMain
 
         ResetForm()
         If e.Cancelled Then
-            lblJobStatus.Text = "Cancelled"
+            lblJobStatus.Text = Constants.JOB_STATUS_CANCELLED
             pbrDeleteData.Value = 0
         Else
-            lblJobStatus.Text = "Done"
+            lblJobStatus.Text = Constants.JOB_STATUS_DONE
         End If
 
         ' Update UI with counters.
@@ -514,7 +513,7 @@ Public Class frmMain
 
         lblDeleteDataValidateDisableResult.ForeColor = Color.DarkSeaGreen
         lblDeleteDataValidateDisableResult.Font = New Font(lblDeleteDataValidateDisableResult.Font, FontStyle.Bold)
-        lblDeleteDataValidateDisableResult.Text = "Success"
+        lblDeleteDataValidateDisableResult.Text = Constants.JOB_STATUS_SUCCESS
 
         ' Allow the user to click on the delete user data button.
         btnDeleteData.Enabled = True
@@ -550,7 +549,7 @@ Public Class frmMain
            String.IsNullOrEmpty(cbxServerEdition.SelectedItem) Or _
            String.IsNullOrEmpty(tbxLDAPServer.Text) Or _
            String.IsNullOrEmpty(lblUserSelectFilePath.Text) Or _
-           lblUserSelectFilePath.Text = "USER LIST FILE NOT LOADED" _
+           lblUserSelectFilePath.Text = Constants.USER_LIST_NOT_LOADED _
         Then
             isFormCompleted = False
         Else
@@ -650,7 +649,7 @@ Public Class frmMain
         If migrationJobInProgress Then
             e.Cancel = True
         Else
-            lblJobStatus.Text = "Ready"
+            lblJobStatus.Text = Constants.JOB_STATUS_READY
         End If
     End Sub
 
@@ -663,13 +662,13 @@ Public Class frmMain
         ' Change the UI to allow the user to restart this job in case a new MDB is needed for example.
         migrationJobInProgress = False
         ToggelMainFormControls(True)
-        btnExportContactLists.Text = "Export Contact Lists"
+        btnExportContactLists.Text = Constants.EXPORT_CONTACT_LIST_BUTTON_TITLE
         btnExportContactLists.FlatStyle = FlatStyle.Standard
-        btnDisableUsers.Text = "Disable Users"
+        btnDisableUsers.Text = Constants.DISABLE_USERS_BUTTON_TITLE
         btnDisableUsers.FlatStyle = FlatStyle.Standard
-        btnDeleteData.Text = "Delete User Data"
+        btnDeleteData.Text = Constants.DELETE_USER_DATA_BUTTON_TITLE
         btnDeleteData.FlatStyle = FlatStyle.Standard
-        btnDeleteDataValidateUsersDisabled.Text = "Validate Users Are Disabled"
+        btnDeleteDataValidateUsersDisabled.Text = Constants.VALIDATE_USERS_DISABLED_BUTTON_TITLE
         btnDeleteDataValidateUsersDisabled.FlatStyle = FlatStyle.Standard
 
     End Sub
@@ -699,8 +698,8 @@ Public Class frmMain
                 ' Hide the User Name: window, and rename the FE window to "FE Hostname:" to just accept IP address/hostname.
                 tbxExportDBInstance.Hide()
                 lblExportDBInstance.Hide()
-                lblDeleteDataDBInstanceFE.Text = "Front-End Hostnames/IP:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The hostname or IP address of all the LCS 2005 Front-End Servers." & vbNewLine & "E.g. myLCS2005Server.corp.example")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_HOST_IP_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_HOST_IP_LCS)
 
 
                 ' Update the Validate User Disabled button configuration.
@@ -714,8 +713,8 @@ Public Class frmMain
                 ' Update the Delete Tab UI for OCS.
                 tbxExportDBInstance.Hide()
                 lblExportDBInstance.Hide()
-                lblDeleteDataDBInstanceFE.Text = "ALL Front-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The DB Instance Names of all the OCS Front-End Servers." & vbNewLine & "E.g. myOCSServer.corp.example\rtc")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_INSTANCES_OCS)
 
 
                 ' Update the Validate User Disabled button configuration.
@@ -726,13 +725,13 @@ Public Class frmMain
 
             ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 Then
                 ' We have select Standard or Enterprise for Lync 2010
-                lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
+                lblExportDBInstance.Text = Constants.LABEL_EXPORT_DB_FE_INSTANCE_HEADER
                 tbxExportDBInstance.Show()
                 lblExportDBInstance.Show()
 
-                lblDeleteDataDBInstanceFE.Text = "ALL Front-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The DB Instance Names of all the Lync 2010 Front-End Servers." & vbNewLine & "E.g. myLync2010Server.corp.example\rtc")
-                ttpMain.SetToolTip(tbxExportDBInstance, "This should be of the format myLync2010Server.corp.example\rtc")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_INSTANCES_LYNC2010_STD)
+                ttpMain.SetToolTip(tbxExportDBInstance, Constants.TOOLTIP_EXPORT_DB_LYNC2010_STD)
 
                 ' Update the Validate User Disabled button configuration.
                 btnDeleteDataValidateUsersDisabled.Hide()
@@ -744,13 +743,13 @@ Public Class frmMain
 
             ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2013 Then
                 ' We have select Standard or Enterprise for Lync 2013
-                lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
+                lblExportDBInstance.Text = Constants.LABEL_EXPORT_DB_FE_INSTANCE_HEADER
                 tbxExportDBInstance.Show()
                 lblExportDBInstance.Show()
 
-                lblDeleteDataDBInstanceFE.Text = "ALL Front-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The DB Instance Names of all the Lync 2013 Front-End Servers." & vbNewLine & " E.g. myLync2013Server.corp.example\rtclocal")
-                ttpMain.SetToolTip(tbxExportDBInstance, "This should be of the format myLync2013Server.corp.example\rtclocal")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_INSTANCES_LYNC2013)
+                ttpMain.SetToolTip(tbxExportDBInstance, Constants.TOOLTIP_EXPORT_DB_LYNC2013)
 
                 ' Update the Validate User Disabled button configuration.
                 btnDeleteDataValidateUsersDisabled.Show()
@@ -772,8 +771,8 @@ Public Class frmMain
                 ToggleDeleteTabUI(True, False)
                 ToggleDeleteTabUI(False, True)
 
-                lblDeleteDataDBInstanceBE.Text = "Back-End Hostnames/IP:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, "The hostname or IP address of all the LCS 2005 Back-End Servers." & vbNewLine & " E.g. myLCS2005Server.corp.example")
+                lblDeleteDataDBInstanceBE.Text = Constants.LABEL_DB_BE_HOST_IP_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, Constants.TOOLTIP_DB_BE_HOST_IP_LCS)
 
                 ' Update the Validate User Disabled button configuration.
                 btnDeleteDataValidateUsersDisabled.Show()
@@ -789,8 +788,8 @@ Public Class frmMain
                 ToggleDeleteTabUI(True, False)
                 ToggleDeleteTabUI(False, True)
 
-                lblDeleteDataDBInstanceBE.Text = "ALL Back-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, "The DB Instance Names of all the OCS Back-End Servers." & vbNewLine & "E.g. myOCSServer.corp.example\rtc*" & vbNewLine & "*default is rtc, but this may be set during install.")
+                lblDeleteDataDBInstanceBE.Text = Constants.LABEL_DB_BE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, Constants.TOOLTIP_DB_BE_INSTANCES_OCS)
 
                 ' Update the Validate User Disabled button configuration.
                 btnDeleteDataValidateUsersDisabled.Show()
@@ -802,19 +801,19 @@ Public Class frmMain
             ElseIf cbxServerType.SelectedIndex = Constants.ServerType.Lync2010 Then
                 ' Here the export box names a back-end instance, matching the back-end routing in
                 ' GenerateJobConfig and HandleExportComplete.
-                lblExportDBInstance.Text = "Back End Server DB Instance Name:"
-                ttpMain.SetToolTip(tbxExportDBInstance, "This should be of the format myLync2010Server.corp.example\rtc*" & vbNewLine & "*default is rtc, but this may be set during install.")
+                lblExportDBInstance.Text = Constants.LABEL_EXPORT_DB_BE_INSTANCE_HEADER
+                ttpMain.SetToolTip(tbxExportDBInstance, Constants.TOOLTIP_EXPORT_DB_LYNC2010_ENT)
                 tbxExportDBInstance.Show()
                 lblExportDBInstance.Show()
 
                 ToggleDeleteTabUI(True, True)
                 ToggleDeleteTabUI(False, True)
 
-                lblDeleteDataDBInstanceFE.Text = "ALL Front-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The DB Instance Names of all the Lync 2010 Front-End Servers." & vbNewLine & " E.g. myLync2010Server.corp.example\rtclocal")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_INSTANCES_LYNC2010_ENT)
 
-                lblDeleteDataDBInstanceBE.Text = "ALL Back-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, "The DB Instance Names of all the Lync 2010 Back-End Servers." & vbNewLine & " E.g. myLync2010Server.corp.example\rtc*" & vbNewLine & "*default is rtc, but this may be set during install.")
+                lblDeleteDataDBInstanceBE.Text = Constants.LABEL_DB_BE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceBE, Constants.TOOLTIP_DB_BE_INSTANCES_LYNC2010)
 
                 ' Update the Validate User Disabled button configuration.
                 btnDeleteDataValidateUsersDisabled.Show()
@@ -824,16 +823,16 @@ Public Class frmMain
 
             Else
                 ' Reached for Lync 2013 and S4B 2015, and also when no server type is selected (-1).
-                lblExportDBInstance.Text = "Front End Server (localhost) DB Instance Name:"
-                ttpMain.SetToolTip(tbxExportDBInstance, "This should be of the format myLync2013Server.corp.example\rtclocal")
+                lblExportDBInstance.Text = Constants.LABEL_EXPORT_DB_FE_INSTANCE_HEADER
+                ttpMain.SetToolTip(tbxExportDBInstance, Constants.TOOLTIP_EXPORT_DB_LYNC2013)
                 tbxExportDBInstance.Show()
                 lblExportDBInstance.Show()
 
                 ToggleDeleteTabUI(True, True)
                 ToggleDeleteTabUI(False, False)
 
-                lblDeleteDataDBInstanceFE.Text = "ALL Front-End DB Instance Names:"
-                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, "The DB Instance Names of all the Lync 2013 Front-End Servers." & vbNewLine & " E.g. myLync2013Server.corp.example\rtclocal")
+                lblDeleteDataDBInstanceFE.Text = Constants.LABEL_DB_FE_INSTANCES_HEADER
+                ttpMain.SetToolTip(tbxDeleteDataDBInstanceFE, Constants.TOOLTIP_DB_FE_INSTANCES_LYNC2013)
 
 
                 ' Update the Validate User Disabled button configuration.

@@ -18,14 +18,14 @@ Public Class frmUserSelectionGenerator
         'If Server Version, Server Type AND LDIF Info have not been specified, display a warning and exit
         If Not isUSGeneratorInfoPresent() Then
             isInputOK = False
-            MsgBox("Please specify the Server Version(1) and LDAP Hostname(3) on the Main form before running the User Selection File Generator.", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_USFG_MISSING_PARAMS, MsgBoxStyle.Information)
             Me.Close()
         End If
 
         'If the Input/Output file paths have not been specified, display a warning
         If isUSGeneratorInfoPresent() And Not isUSGeneratorFilePathsSet() Then
             isInputOK = False
-            MsgBox("Please specify Input/Output file names", MsgBoxStyle.Information)
+            MsgBox(Constants.MSGBOX_USFG_INVALID_FILE_NAMES, MsgBoxStyle.Information)
         End If
 
         Logger.LogDebug("btnFileGeneratorGenerate_Click:Configuration valid.  About to generate user list file.")
@@ -34,7 +34,7 @@ Public Class frmUserSelectionGenerator
 
             'Handle state & background worker appropriately
             'If the user wants to Generate a user list, jump into the BGW
-            If btnFileGeneratorGenerate.Text = "Generate User List File" Then
+            If btnFileGeneratorGenerate.Text = Constants.GENERATE_USER_LIST_BUTTON_TITLE Then
                 'Do some basic checks to ensure that the state of the app is ok to process
                 If Not bgwUserListFileGen.IsBusy Then
                     'Build & pass args to the _DoWork() method
@@ -54,10 +54,10 @@ Public Class frmUserSelectionGenerator
                     'Change visual attributes of button to ensure user can abort as soon as it starts
                     btnFileGeneratorGenerate.FlatStyle = Windows.Forms.FlatStyle.Flat
                     ' The caption doubles as the run state. The check above compares it to
-                    ' "Generate User List File" to choose between start and abort, and
-                    ' RunWorkerCompleted restores it, so all three strings must stay identical.
-                    btnFileGeneratorGenerate.Text = "Abort Now"
-                    lblUserListFileGenStatus.Text = "Running"
+                    ' GENERATE_USER_LIST_BUTTON_TITLE to choose between start and abort, and
+                    ' RunWorkerCompleted restores it.
+                    btnFileGeneratorGenerate.Text = Constants.JOB_ABORT_NOW
+                    lblUserListFileGenStatus.Text = Constants.JOB_IN_PROGRESS
                     'Disable form controls to avoid user complexities
                     ToggleULGFormControls(False)
                 End If
@@ -195,22 +195,22 @@ Public Class frmUserSelectionGenerator
         'Reenable relevant controls
         ToggleULGFormControls(True)
         btnFileGeneratorGenerate.FlatStyle = Windows.Forms.FlatStyle.Standard
-        btnFileGeneratorGenerate.Text = "Generate User List File"
+        btnFileGeneratorGenerate.Text = Constants.GENERATE_USER_LIST_BUTTON_TITLE
 
         ' Cancelled is tested before Error, and Result is read only in the success branch. Reading
         ' Result after a cancel or an error throws.
         If e.Cancelled Then
-            lblUserListFileGenStatus.Text = "Cancelled"
+            lblUserListFileGenStatus.Text = Constants.JOB_STATUS_CANCELLED
             pbrUserListFileGen.Value = 0
             Logger.LogInfo("bgwUserListFileGen_RunWorkerCompleted:User List file generation cancelled.")
             'Reset the output path
             lblFileGeneratorSavePath.Text = ""
         ElseIf e.Error IsNot Nothing Then
-            lblUserListFileGenStatus.Text = "Error! See log."
+            lblUserListFileGenStatus.Text = Constants.JOB_STATUS_ERROR
             lblFileGeneratorSavePath.Text = ""
             Logger.LogError("bgwUserListFileGen_RunWorkerCompleted:Encountered an error while generating User List File. " & e.Error.Message)
         Else
-            lblUserListFileGenStatus.Text = "Done"
+            lblUserListFileGenStatus.Text = Constants.JOB_STATUS_DONE
             'Pass the generated file path back to frmMain
             frmMain.lblUserSelectFilePath.Text = lblFileGeneratorSavePath.Text
             Logger.LogInfo("bgwUserListFileGen_RunWorkerCompleted:Successfully generated User List file: " & lblFileGeneratorSavePath.Text)
@@ -230,7 +230,7 @@ Public Class frmUserSelectionGenerator
         ' the path is cleared after a run.
         If Not lblFileGeneratorSavePath.Text = "" Then
             pbrUserListFileGen.Value = 0
-            lblUserListFileGenStatus.Text = "Ready"
+            lblUserListFileGenStatus.Text = Constants.JOB_STATUS_READY
         End If
     End Sub
 
@@ -246,7 +246,7 @@ Public Class frmUserSelectionGenerator
         'All Users specified.  Toggle input control & indicate File input not required
         gbxUSGInput.Enabled = False
         lnkFileGeneratorViewSample.Enabled = False
-        lblFileGeneratorOpenPath.Text = "All Users - No Input File Required"
+        lblFileGeneratorOpenPath.Text = Constants.ALL_USERS_NO_INPUT_FILE_REQUIRED
     End Sub
 
     Private Sub rbnFileGeneratorUserFromFile_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbnFileGeneratorUserFromFile.CheckedChanged
