@@ -184,7 +184,7 @@ Public Class ContactExportProcessor
             End If
 
             'lets now update the progress bar OK!
-            bgwJobProcessor.ReportProgress(CInt(Math.Round(CDbl(currentUserNumber / CDbl(userList.Count)), 2, MidpointRounding.AwayFromZero) * 100), Constants.JobType.Export)
+            bgwJobProcessor.ReportProgress(CInt(Math.Round(currentUserNumber / userList.Count, 2, MidpointRounding.AwayFromZero) * 100), Constants.JobType.Export)
 
         Next
 

@@ -21,7 +21,6 @@ Public Class DbConnectionFactory
 
         Logger.EnterMethod()
         Try
-            con = New SqlConnection()
             con.ConnectionString = connectionString
             Logger.LogDebug("DbConnectionFactory::GetConnection:Attempting to Open connection with String : " & connectionString)
             con.Open()

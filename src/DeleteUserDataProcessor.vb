@@ -72,8 +72,7 @@ Public Class DeleteUserDataProcessor
 
                 totalNumberOfUserDeletesToDo = dbconnections.Count * userList.Count
 
-                Dim svrTypeSelected As Constants.ServerType = svrType
-                VerifyDBTypes(svrTypeSelected, dbconnections)
+                VerifyDBTypes(svrType, dbconnections)
                 DeleteDataFromServers(dbconnections, userList, bgwJobProcessor, e)
             Else
                 Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Enterprise Edition Server.")
@@ -84,8 +83,7 @@ Public Class DeleteUserDataProcessor
                     Dim opDbConnCommon As List(Of CommSvrDbConnection) = setupDBConnections(beServerDBInstances, svrType)
                     totalNumberOfUserDeletesToDo = opDbConnCommon.Count * userList.Count
 
-                    Dim svrTypeSelected As Constants.ServerType = svrType
-                    VerifyDBTypes(svrTypeSelected, opDbConnCommon)
+                    VerifyDBTypes(svrType, opDbConnCommon)
                     DeleteDataFromServers(opDbConnCommon, userList, bgwJobProcessor, e)
                 ElseIf svrType = Constants.ServerType.Lync2010 Then
                     Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Setting up database connections for Lync2010.")
@@ -95,9 +93,8 @@ Public Class DeleteUserDataProcessor
                     ' covers both.
                     totalNumberOfUserDeletesToDo = oldi.Count * userList.Count + opDbConnCommon.Count * userList.Count
 
-                    Dim svrTypeSelected As Constants.ServerType = svrType
-                    VerifyDBTypes(svrTypeSelected, oldi)
-                    VerifyDBTypes(svrTypeSelected, opDbConnCommon)
+                    VerifyDBTypes(svrType, oldi)
+                    VerifyDBTypes(svrType, opDbConnCommon)
                     DeleteDataFromServers(opDbConnCommon, userList, bgwJobProcessor, e)
                     DeleteDataFromServers(oldi, userList, bgwJobProcessor, e)
                 ElseIf svrType = Constants.ServerType.Lync2013 Or svrType = Constants.ServerType.S4B2015 Then
@@ -105,8 +102,7 @@ Public Class DeleteUserDataProcessor
                     Dim oldi As List(Of CommSvrDbConnection) = setupDBConnections(feServerDBInstances, svrType)
                     totalNumberOfUserDeletesToDo = oldi.Count * userList.Count
 
-                    Dim svrTypeSelected As Constants.ServerType = svrType
-                    VerifyDBTypes(svrTypeSelected, oldi)
+                    VerifyDBTypes(svrType, oldi)
                     DeleteDataFromServers(oldi, userList, bgwJobProcessor, e)
                 End If
 
@@ -190,7 +186,7 @@ Public Class DeleteUserDataProcessor
                 counters.userNotFoundDisabled()
             End If
             'update progress
-            bgwProc.ReportProgress(CInt(Math.Round(CDbl(currentUserNum / CDbl(totalNumberOfUserDeletesToDo)), 2, MidpointRounding.AwayFromZero) * 100), Constants.JobType.Delete)
+            bgwProc.ReportProgress(CInt(Math.Round(currentUserNum / totalNumberOfUserDeletesToDo, 2, MidpointRounding.AwayFromZero) * 100), Constants.JobType.Delete)
         Next
         Logger.ExitMethod()
     End Sub

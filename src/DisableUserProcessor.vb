@@ -71,7 +71,7 @@ Public Class DisableUserProcessor
 
                 ' Example: with 3 of 7 users done, 3/7 = 0.4286, which rounds to 0.43 and gives
                 ' 43. JobType.Disable travels as the user state.
-                bgwJobProcessor.ReportProgress(CInt(Math.Round((CType(userProcessCount, Double) / users.Count), 2, MidpointRounding.AwayFromZero) * 100), JobType.Disable)
+                bgwJobProcessor.ReportProgress(CInt(Math.Round(userProcessCount / users.Count, 2, MidpointRounding.AwayFromZero) * 100), JobType.Disable)
             End If
 
         Next

@@ -194,7 +194,7 @@ Public Class ValidateUserDisabledProcessor
                 ' The percentage is the fraction rounded to two places, times 100: 7 of 30 gives
                 ' 0.2333, then 0.23, then 23. The total is at least 1 here, because this line runs
                 ' only with a connection and a non-blank user.
-                bgwJobProcessor.ReportProgress(Math.Round(currentUserNum / totalNumberOfUserValidationsToDo, 2, MidpointRounding.AwayFromZero) * 100, CType(Constants.JobType.Validate, Constants.JobType))
+                bgwJobProcessor.ReportProgress(Math.Round(currentUserNum / totalNumberOfUserValidationsToDo, 2, MidpointRounding.AwayFromZero) * 100, Constants.JobType.Validate)
             End If
         Next userSipUri
     End Sub

@@ -153,7 +153,6 @@ Public Class WMIConnection
     Private Function getGroups(ByVal userInstanceId As String) As Dictionary(Of String, String)
         Logger.EnterMethod()
         'get all of the groups(tags) the user has
-        Dim strGroupIdNameList(1, 0) As String
         Dim groupQuery As ObjectQuery
         Dim groupSearcher As ManagementObjectSearcher
         Dim retGroups As ManagementObjectCollection
