@@ -51,7 +51,7 @@ Public Class ContactExportProcessor
         Dim currentUserNumber As Integer = 0
 
         Dim userContacts As EnduserRoster = Nothing
-        Dim cnt As New SummaryCounters(Constants.JobType.Export)
+        Dim counters As New SummaryCounters(Constants.JobType.Export)
 
         Dim sqlHostName As String = Nothing
 
@@ -166,21 +166,21 @@ Public Class ContactExportProcessor
                         'write the contacts for the user
                         contactFileWriter.writeUsersContacts(userContacts)
                         Logger.LogInfo("ContactExportProcessor::GenerateFile:Processed user OK: " & user)
-                        cnt.userProcessedOK()
+                        counters.userProcessedOK()
 
                     Catch ex As Exception
                         Logger.LogError("ContactExportProcessor::GenerateFile:Encountered an error while processing user: " & user & ". Excep: " & ex.Message)
-                        cnt.userErrored()
+                        counters.userErrored()
                     End Try
                 Else
                     'userid or instance id do not exist. skipping this user
                     Logger.LogError("ContactExportProcessor::GenerateFile:The resource/instanceId does not exist for the user. Skipping.")
-                    cnt.userErrored()
+                    counters.userErrored()
                 End If
             Else
                 'user is disabled or not found
                 Logger.LogError("ContactExportProcessor::GenerateFile:User " & user & " is not a valid user in the AD. Skipping.")
-                cnt.userNotFoundDisabled()
+                counters.userNotFoundDisabled()
             End If
 
             'lets now update the progress bar OK!
@@ -192,7 +192,7 @@ Public Class ContactExportProcessor
         contactFileWriter.Close()
         If aDbCon IsNot Nothing Then aDbCon.Close()
 
-        e.Result = cnt
+        e.Result = counters
         Logger.ExitMethod()
     End Sub
 

@@ -80,30 +80,30 @@ Public Class DeleteUserDataProcessor
                 If svrType = Constants.ServerType.LCS2005 Or svrType = Constants.ServerType.OCS2007R2 Then
                     Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Setting up database connections for Non-Lync server.")
                     ' these are LCS 2005 and OCS 2007 R2 servers
-                    Dim opDbConnCommon As List(Of CommSvrDbConnection) = setupDBConnections(beServerDBInstances, svrType)
-                    totalNumberOfUserDeletesToDo = opDbConnCommon.Count * userList.Count
+                    Dim beDbConnections As List(Of CommSvrDbConnection) = setupDBConnections(beServerDBInstances, svrType)
+                    totalNumberOfUserDeletesToDo = beDbConnections.Count * userList.Count
 
-                    VerifyDBTypes(svrType, opDbConnCommon)
-                    DeleteDataFromServers(opDbConnCommon, userList, bgwJobProcessor, e)
+                    VerifyDBTypes(svrType, beDbConnections)
+                    DeleteDataFromServers(beDbConnections, userList, bgwJobProcessor, e)
                 ElseIf svrType = Constants.ServerType.Lync2010 Then
                     Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Setting up database connections for Lync2010.")
-                    Dim opDbConnCommon As List(Of CommSvrDbConnection) = setupDBConnections(beServerDBInstances, svrType)
-                    Dim oldi As List(Of CommSvrDbConnection) = setupDBConnections(feServerDBInstances, svrType)
+                    Dim beDbConnections As List(Of CommSvrDbConnection) = setupDBConnections(beServerDBInstances, svrType)
+                    Dim feDbConnections As List(Of CommSvrDbConnection) = setupDBConnections(feServerDBInstances, svrType)
                     ' Lync 2010 Enterprise deletes from both lists, back end first, so the total
                     ' covers both.
-                    totalNumberOfUserDeletesToDo = oldi.Count * userList.Count + opDbConnCommon.Count * userList.Count
+                    totalNumberOfUserDeletesToDo = feDbConnections.Count * userList.Count + beDbConnections.Count * userList.Count
 
-                    VerifyDBTypes(svrType, oldi)
-                    VerifyDBTypes(svrType, opDbConnCommon)
-                    DeleteDataFromServers(opDbConnCommon, userList, bgwJobProcessor, e)
-                    DeleteDataFromServers(oldi, userList, bgwJobProcessor, e)
+                    VerifyDBTypes(svrType, feDbConnections)
+                    VerifyDBTypes(svrType, beDbConnections)
+                    DeleteDataFromServers(beDbConnections, userList, bgwJobProcessor, e)
+                    DeleteDataFromServers(feDbConnections, userList, bgwJobProcessor, e)
                 ElseIf svrType = Constants.ServerType.Lync2013 Or svrType = Constants.ServerType.S4B2015 Then
                     Logger.LogDebug("DeleteUserDataProcessor::DeleteData:Setting up database connections for Lync2013.")
-                    Dim oldi As List(Of CommSvrDbConnection) = setupDBConnections(feServerDBInstances, svrType)
-                    totalNumberOfUserDeletesToDo = oldi.Count * userList.Count
+                    Dim feDbConnections As List(Of CommSvrDbConnection) = setupDBConnections(feServerDBInstances, svrType)
+                    totalNumberOfUserDeletesToDo = feDbConnections.Count * userList.Count
 
-                    VerifyDBTypes(svrType, oldi)
-                    DeleteDataFromServers(oldi, userList, bgwJobProcessor, e)
+                    VerifyDBTypes(svrType, feDbConnections)
+                    DeleteDataFromServers(feDbConnections, userList, bgwJobProcessor, e)
                 End If
 
             End If

@@ -50,9 +50,9 @@ Public MustInherit Class LyncDbConnection
         Dim sqlCn As SqlClient.SqlConnection = GetConnection()
         Dim sqlcmd As SqlClient.SqlCommand = New SqlClient.SqlCommand
         Dim dbReader As SqlClient.SqlDataReader = Nothing
-        Dim contactGroupsList As Byte()
+        Dim groupDisplayNameBytes As Byte()
         Dim contactUserId As String
-        Dim contactDisplayName As String
+        Dim groupDisplayName As String
         Dim enduserRoster As EnduserRoster = Nothing
 
         Try
@@ -73,9 +73,9 @@ Public MustInherit Class LyncDbConnection
                 Do While dbReader.Read()
                     contactUserId = dbReader.GetSqlString(0).Value
                     ' Group display names are stored as bytes and decoded as UTF-8.
-                    contactGroupsList = dbReader.GetSqlBytes(1).Buffer
-                    contactDisplayName = System.Text.Encoding.UTF8.GetString(contactGroupsList)
-                    enduserRoster.addContactToRoster(contactUserId, contactDisplayName)
+                    groupDisplayNameBytes = dbReader.GetSqlBytes(1).Buffer
+                    groupDisplayName = System.Text.Encoding.UTF8.GetString(groupDisplayNameBytes)
+                    enduserRoster.addContactToRoster(contactUserId, groupDisplayName)
                 Loop
             Else
                 Logger.LogDebug("LyncDbConnection::getRosterForUser:No Contacts or Groups found for this user. User may be disabled.")

@@ -122,11 +122,11 @@ Public Class ValidateUserDisabledProcessor
             Next dbi
         Catch ex As Exception
             'Close any open connections before exiting
-            For Each noClose As CommSvrDbConnection In dbCons
-                If noClose IsNot Nothing Then
-                    noClose.Close()
+            For Each dbCon As CommSvrDbConnection In dbCons
+                If dbCon IsNot Nothing Then
+                    dbCon.Close()
                 End If
-            Next noClose
+            Next dbCon
             Throw ex
         End Try
         Return dbCons

@@ -121,13 +121,13 @@ Public Class WMIConnection
                     ' {Friends→2} and contacts {sip:a→2, sip:b→5} add only sip:a under Friends. A
                     ' contact whose group isn't found is left out.
                     For Each grp As KeyValuePair(Of String, String) In groups
-                        For Each cnt As KeyValuePair(Of String, String) In contacts
+                        For Each contact As KeyValuePair(Of String, String) In contacts
                             'we have a valid roster
-                            If grp.Value = cnt.Value Then
-                                Logger.LogDebug("WMIConnection::getRosterForUser:Adding contact to roster: " + cnt.Key + "|" + grp.Key)
-                                roster.addContactToRoster(cnt.Key, grp.Key)
+                            If grp.Value = contact.Value Then
+                                Logger.LogDebug("WMIConnection::getRosterForUser:Adding contact to roster: " + contact.Key + "|" + grp.Key)
+                                roster.addContactToRoster(contact.Key, grp.Key)
                             End If
-                        Next cnt
+                        Next contact
                     Next grp
                 Else
                     Logger.LogDebug("WMIConnection::getRosterForUser:No Contacts or Groups found for user: " + userSipUri)
